@@ -1,0 +1,30 @@
+Partial Public Class frmSplash
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+    End Sub
+
+    Public bActivated As Boolean
+
+    Private Sub frmSplash_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+        ' Disposing on close means this instance cannot be shown again.
+        Me.Dispose()
+    End Sub
+
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
+
+    Private Sub frmSplash_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Replaces the designer's placeholder text, so the label always shows the running
+        ' assembly's version.
+        Dim strVersion As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
+        Me.lblVersion.Text = "Version = " & strVersion
+    End Sub
+
+End Class
