@@ -120,7 +120,11 @@ namespace Dallerex.Data
 		MayBeNull		= 0x00000040,
 		IsLong			= 0x00000080,
 		IsRowVersion	= 0x00000200,
-		IsKey			= 0x00008000
+		IsKey			= 0x00008000,
+		DBCOLUMNFLAGS_WRITE			= Write,
+		DBCOLUMNFLAGS_ISFIXEDLENGTH	= IsFixedLength,
+		DBCOLUMNFLAGS_ISLONG		= IsLong,
+		DBCOLUMNFLAGS_ISROWVER		= IsRowVersion
 	}
 
 	public delegate void RowInsertedEventHandler( object sender, RowInsertedCancelEventArgs e );

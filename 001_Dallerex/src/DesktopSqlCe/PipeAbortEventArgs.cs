@@ -35,4 +35,11 @@ namespace Dallerex.DesktopSqlCe
 			}
 		}
 	}
+
+	public delegate void PipeAbortEventHandler(object sender, PipeAbortEventArgs e);
+
+	/// <summary>
+	/// Called by the native pipe when the connection is aborted.
+	/// </summary>
+	public delegate void PipeAbortCallback(int hr);
 }

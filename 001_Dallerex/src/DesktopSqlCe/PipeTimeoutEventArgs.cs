@@ -45,4 +45,11 @@ namespace Dallerex.DesktopSqlCe
 		}
 	}
 
+
+	public delegate void PipeTimeoutEventHandler(object sender, PipeTimeoutEventArgs e);
+
+	/// <summary>
+	/// Called by the native pipe when a wait times out: 0 aborts, 1 keeps waiting.
+	/// </summary>
+	public delegate int PipeTimeoutCallback(ref int dwTimeout);
 }

@@ -33,6 +33,10 @@ namespace Dallerex.DesktopSqlCe
 		/// </summary>
 		Fail = 11,
 		Progress = 12,
+		/// <summary>
+		/// Reply to BeginTransaction, Commit or Rollback when the device failed it.
+		/// </summary>
+		ErrorOccurred = 13,
 	
 		GetSqlError = 20,
 		SqlError = 21,
@@ -62,6 +66,37 @@ namespace Dallerex.DesktopSqlCe
 	{
 		Data = 0,
 		Nothing = 1
+	}
+
+	/// <summary>
+	/// Returned by the native PipeOpen* calls; Success is the native success return.
+	/// </summary>
+	public enum PipeStatus : int
+	{
+		Success = 0,
+		MissingDLL,
+		WrongDLLVersion,
+		OutOfMemory,
+		AlreadyConnected,
+		InstallFailed,
+		InvalidLicense,
+		InvalidPointer,
+		RapiInitFailed,
+		RapiInvokeFailed,
+		RapiTimeout,
+		StartFailed,
+		TcpIpInitializeFail,
+		TcpIpConnectFail,
+		TcpIpGetHostFail
+	}
+
+	/// <summary>
+	/// How a table rowset reports a failed insert or update: at once, or queued on the pipe.
+	/// </summary>
+	public enum SqlCeReportError : int
+	{
+		Sync = 0,
+		Defer = 1
 	}
 
     public enum DeviceMonitorMsg : int

@@ -11,6 +11,41 @@ namespace Dallerex.DesktopSqlCe
 	/// One database on the device, reached over a pipe that may serve several databases. m_iIndex
 	/// is -1 while closed; otherwise it is the server index selected before pipe commands.
 	/// </summary>
+	public delegate void SqlCeDatabaseClosedEventHandler(object sender, EventArgs e);
+
+	public enum SqlCeEncryptionMode
+	{
+		None = 0,
+		Encrypted = 1
+	}
+
+	public enum SqlCeTransactionCommitMode
+	{
+		Deferred = 0,
+		Immediate = 1
+	}
+
+	/// <summary>
+	/// OLE DB DB_MODE_* values.
+	/// </summary>
+	public enum SqlCeDatabaseInitMode
+	{
+		Read = 1,
+		Write = 2,
+		ReadWrite = 3
+	}
+
+	/// <summary>
+	/// The major version is in bits 8-15.
+	/// </summary>
+	public enum SqlCeVersion
+	{
+		Default = 0,
+		SqlCe20 = 0x0200,
+		SqlCe30 = 0x0300,
+		SqlCe35 = 0x0305
+	}
+
 	public class SqlCeDatabase : DbDatabase, IDisposable
 	{
 		protected Pipe m_pipe;

@@ -1,5 +1,11 @@
 namespace Dallerex.DesktopSqlCe
 {
+	public enum SqlCeRepairOption
+	{
+		DeleteCorruptedRows = 0,
+		RecoverCorruptedRows = 1
+	}
+
 	public class SqlCeEngine
 	{
 		private Pipe		m_pipe;
@@ -22,12 +28,12 @@ namespace Dallerex.DesktopSqlCe
 				{
 					PipeMessage		in_msg = m_pipe.GetMessage();
 
-					if ( in_msg.Code == CommandCode.Error )
+					if ( in_msg.CommandCode == CommandCode.Error )
 					{
 						SqlCeException	x = new SqlCeException( in_msg );
 						throw x;
 					}
-					if ( in_msg.Code != CommandCode.Ok )
+					if ( in_msg.CommandCode != CommandCode.Ok )
 					{
 						throw new PipeException( "Unexpected reply from device: " + in_msg.Code.ToString() );
 					}
@@ -51,12 +57,12 @@ namespace Dallerex.DesktopSqlCe
 				{
 					PipeMessage		in_msg = m_pipe.GetMessage();
 
-					if ( in_msg.Code == CommandCode.Error )
+					if ( in_msg.CommandCode == CommandCode.Error )
 					{
 						SqlCeException	x = new SqlCeException( in_msg );
 						throw x;
 					}
-					if ( in_msg.Code != CommandCode.Ok )
+					if ( in_msg.CommandCode != CommandCode.Ok )
 					{
 						throw new PipeException( "Unexpected reply from device: " + in_msg.Code.ToString() );
 					}

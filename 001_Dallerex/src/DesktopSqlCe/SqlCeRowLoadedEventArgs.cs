@@ -30,4 +30,6 @@ namespace Dallerex.DesktopSqlCe
             get{ return m_nRowCount; }
         }
 	}
+
+	public delegate void SqlCeRowLoadedEventHandler(object sender, SqlCeRowLoadedEventArgs e);
 }

@@ -46,4 +46,12 @@ namespace Dallerex.DesktopSqlCe
 			get { return m_state; }
 		}
 	}
+
+	public delegate void SqlCeRowTransferEventHandler(object sender, SqlCeRowTransferEventArgs e);
+
+	public enum TransferState
+	{
+		Updating,
+		Updated
+	}
 }

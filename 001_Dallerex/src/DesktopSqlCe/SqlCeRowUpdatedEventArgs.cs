@@ -22,4 +22,6 @@ namespace Dallerex.DesktopSqlCe
       }
     }
   }
+
+	public delegate void SqlCeRowUpdatedEventHandler(object sender, SqlCeRowUpdatedEventArgs e);
 }

@@ -26,4 +26,6 @@ namespace Dallerex.DesktopSqlCe
       }
     }
   }
+
+	public delegate void SqlCeRowUpdatingEventHandler(object sender, SqlCeRowUpdatingEventArgs e);
 }

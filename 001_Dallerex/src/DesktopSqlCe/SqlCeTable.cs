@@ -3,6 +3,8 @@ using System.Text;
 
 namespace Dallerex.DesktopSqlCe
 {
+	public delegate void SqlCeTableDroppedEventHandler(object sender, EventArgs e);
+
 	public class SqlCeTable : Dallerex.Data.DbTable
 	{
 		/// <summary>

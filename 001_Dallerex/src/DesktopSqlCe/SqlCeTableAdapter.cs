@@ -5,6 +5,19 @@ using Dallerex.Data;
 
 namespace Dallerex.DesktopSqlCe
 {
+	public enum SqlCeTableAdapterFillMode
+	{
+		Bulk,
+		Batch,
+		Line
+	}
+
+	public enum SqlCeTableAdapterUpdateMode
+	{
+		Normal = 0,
+		WriteThrough = 1
+	}
+
     /// <summary>
     /// A SqlCeTableAdapter is the recommended way of reading data from and writing to a database.
     /// The adapter is considered to have exclusive access to the underlying table and an open rowset

@@ -28,4 +28,11 @@ namespace Dallerex.DesktopSqlCe
 			}
 		}
 	}
+
+	public enum TableCopyStatus
+	{
+		Done,
+		Error,
+		Progress
+	}
 }

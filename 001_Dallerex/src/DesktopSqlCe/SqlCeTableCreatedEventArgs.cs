@@ -23,4 +23,6 @@ namespace Dallerex.DesktopSqlCe
 			}
 		}
 	}
+
+	public delegate void SqlCeTableCreatedEventHandler(object sender, SqlCeTableCreatedEventArgs e);
 }

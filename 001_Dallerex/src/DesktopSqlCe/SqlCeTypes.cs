@@ -80,4 +80,79 @@ namespace Dallerex.DesktopSqlCe
 		public uint	nOffset;
 	}
 
+
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	internal struct PIPEVERSION
+	{
+		public int		nMajor;
+		public int		nMinor;
+		public int		nBuild;
+	}
+
+	/// <summary>
+	/// Filled by RowsetGetInfo. nType is 0 for a base table, 1 for a command.
+	/// </summary>
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	public struct RowsetInfo
+	{
+		public int		hr;
+		public int		iIndex;
+		public int		nType;
+		public int		nColumns;
+		public int		nIndexColumns;
+	}
+
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	internal struct SQLCOMMAND
+	{
+		public int		iIndex;
+		public bool		bImmediate;
+		public bool		bRowset;
+		public bool		bPrepare;
+		public bool		bHasText;
+	}
+
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	public struct RSQL_DATABASE
+	{
+		public int		nEncryptMode;
+		public int		nAutoShrink;
+		public int		nBufferMax;
+		public int		nCommitMode;
+		public int		nDatabaseMax;
+		public int		nFlushInterval;
+		public int		nLocale;
+		public int		nLockEscalation;
+		public int		nLockTimeout;
+		public int		nTempFileMax;
+		public int		nVersion;
+		public int		nInitMode;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=260)]
+		public string	strFileName;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=260)]
+		public string	strPassword;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=260)]
+		public string	strTempPath;
+	}
+
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	internal struct SCHTableTransfer
+	{
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=129)]
+		public string	strTableSrc;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=129)]
+		public string	strTableTgt;
+		public int		nColumns;
+	}
+
+	[StructLayoutAttribute(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	internal struct SCHColumnMap
+	{
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=129)]
+		public string	strColumnSrc;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=129)]
+		public string	strColumnTgt;
+		public int		iColumnSrc;
+		public int		iColumnTgt;
+	}
 }
