@@ -16,7 +16,7 @@ Module Declares
     Public Function gf_GetRegSetting(ByVal AppName As String, _
                                      ByVal SectionName As String, _
                                      ByVal KeyName As String, _
-                                     ByVal DefaultValue As String, _
+                                     Optional ByVal DefaultValue As String = "", _
                                      Optional ByVal ckEY As Boolean = False) As Object
 
         Dim TheSetting As String

@@ -89,7 +89,7 @@ Partial Public Class FrmStartUp
         On Error Resume Next
         Dim HelpFilePath As String
         'set HTML help filepath
-        HelpFilePath = System.Windows.Forms.Application.ExecutablePath.Substring(0, System.Windows.Forms.Application.ExecutablePath.LastIndexOf("\"))
+        HelpFilePath = System.Windows.Forms.Application.StartupPath
         System.Windows.Forms.Help.ShowHelp(Me.ActiveControl, HelpFilePath & "\BillQuickCE2008.chm", System.Windows.Forms.HelpNavigator.TopicId, "4")
 
     End Sub
@@ -177,7 +177,7 @@ Partial Public Class FrmStartUp
 
                 Dim HelpFilePath As String
 
-                HelpFilePath = System.Windows.Forms.Application.ExecutablePath.Substring(0, System.Windows.Forms.Application.ExecutablePath.LastIndexOf("\"))
+                HelpFilePath = System.Windows.Forms.Application.StartupPath
 
                 Dim frm = New BQUserManagment90.frmUserManagment
                 frm.connectionString = mblGProc.gs_ConnectString

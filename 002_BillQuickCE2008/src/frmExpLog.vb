@@ -43,7 +43,7 @@ Public Class frmExpLog
             Dim strSQL As String
 
             Cursor.Current = Cursors.WaitCursor
-            gf_OpenConnectionCE(True)
+            gp_OpenConnectionCE(True)
 
             ''Get Emp
             strSQL = "SELECT EmployeeID, EmployeeID + ' | ' + EmpName as EmpDisplay FROM Employee ORDER BY EmployeeID;"
@@ -80,7 +80,7 @@ Public Class frmExpLog
 
         ''*** Display current ELEntry (for editing) ***
         Dim strSQL As String
-        gf_OpenConnectionCE(True)
+        gp_OpenConnectionCE(True)
         Dim cmd As SqlCeCommand
         Dim rsELEntry As SqlCeDataReader
 
@@ -89,7 +89,7 @@ Public Class frmExpLog
         On Error Resume Next
 
         strSQL = "SELECT * FROM ExpenseLog WHERE ELID=" & ELID.ToString
-        cmd = New SqlCeCommand(strSQL, cnGlobal)
+        cmd = New SqlCeCommand(strSQL, m_cnGlobal)
         rsELEntry = cmd.ExecuteReader
         While rsELEntry.Read
             Me.txtELChgAmt.Text = rsELEntry("ELChgAmt")
@@ -129,10 +129,10 @@ Public Class frmExpLog
     Private Sub fp_InsertEL()
 
         Try
-            Call gf_OpenConnectionCE(True)
+            Call gp_OpenConnectionCE(True)
 
             ''Get next ELID
-            Dim cmd As New SqlCeCommand("Select Max(ElID) From ExpenseLog", cnGlobal)
+            Dim cmd As New SqlCeCommand("Select Max(ElID) From ExpenseLog", m_cnGlobal)
             Dim NewELID As Object
             ' Int16 limits the new ID to 32767; a larger Max(ElID) raises OverflowException, which
             ' the SqlCeException handler does not catch.
@@ -154,7 +154,7 @@ Public Class frmExpLog
             ''*** Insert EL Entry ****
             Dim Ins As SqlCeCommand
             Ins = New SqlCeCommand()
-            Ins.Connection = cnGlobal
+            Ins.Connection = m_cnGlobal
             Ins.CommandText = "INSERT INTO ExpenseLog (ELID, EmployeeID, ProjectID, ExpID, ELDescription, ProjectName,ELCost,ELChgAmt,ELUnits,Reimbursable,ELSendStatus,ELPosted,ELBillable,IsSub,ELpaid,ELMemo,ELDate) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ? );"
 
 
@@ -242,13 +242,13 @@ Public Class frmExpLog
                 Exit Sub
             End If
 
-            Call gf_OpenConnectionCE(True)
+            Call gp_OpenConnectionCE(True)
 
             ''*** Update EL Entry ****
             Dim Upd As SqlCeCommand
             Upd = New SqlCeCommand
 
-            Upd.Connection = cnGlobal
+            Upd.Connection = m_cnGlobal
             Dim strSQL As String
 
             strSQL = "UPDATE ExpenseLog "
@@ -447,12 +447,12 @@ Public Class frmExpLog
 
         Dim strSQL As String
         strSQL = "Delete From ExpenseLog WHERE ELID=" & ELID.ToString
-        gf_OpenConnectionCE(True)
+        gp_OpenConnectionCE(True)
         Dim cmdDeleteEL As SqlCeCommand
         cmdDeleteEL = New SqlCeCommand
         cmdDeleteEL.CommandType = CommandType.Text
         cmdDeleteEL.CommandText = strSQL
-        cmdDeleteEL.Connection = cnGlobal
+        cmdDeleteEL.Connection = m_cnGlobal
         cmdDeleteEL.ExecuteNonQuery()
 
         ELID = 0

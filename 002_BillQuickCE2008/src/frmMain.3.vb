@@ -69,7 +69,7 @@ Partial Public Class frmMain
 
             TimeLockRegLic.gs_ProdCode = "ENT"
 
-            gs_SettingsPath = Application.ExecutablePath.Substring(0, Application.ExecutablePath.LastIndexOf("\")) & "\BQCESQL.ini"
+            gs_SettingsPath = Application.StartupPath & "\BQCESQL.ini"
             fp_FillDisplayVars()
 
             If UCase(TimeLockRegLic.gs_ProdCode) = "CE08E" Then

@@ -150,7 +150,7 @@ Partial Public Class frmMain
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
         On Error Resume Next
         Dim sHelpPath As String
-        sHelpPath = Application.ExecutablePath.Substring(0, Application.ExecutablePath.LastIndexOf("\"))
+        sHelpPath = Application.StartupPath
 
         Help.ShowHelp(ActiveControl, sHelpPath & "\BillQuickCE2008.chm", HelpNavigator.TopicId, "13")
 

@@ -20,11 +20,4 @@ Partial Public Class frmSplash
         Me.Close()
     End Sub
 
-    Private Sub frmSplash_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Replaces the designer's placeholder text, so the label always shows the running
-        ' assembly's version.
-        Dim strVersion As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
-        Me.lblVersion.Text = "Version = " & strVersion
-    End Sub
-
 End Class

@@ -37,7 +37,7 @@ Partial Public Class frmTimeEntry
     Private Sub frmTimeEntry_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Cursor.Current = Cursors.WaitCursor
-            gf_OpenConnectionCE(True)
+            gp_OpenConnectionCE(True)
             fp_populateListBoxes()
             fp_populateTimeSlotCombos()
             Application.DoEvents()
@@ -87,12 +87,12 @@ Partial Public Class frmTimeEntry
         Dim strSelect As String
         Dim varIndex As Object
 
-        Call gf_OpenConnectionCE(True)
+        Call gp_OpenConnectionCE(True)
 
         Try
             strSelect = "SELECT * FROM TimeEntry WHERE TEID=" & TEID.ToString
 
-            cm = New SqlCeCommand(strSelect, cnGlobal)
+            cm = New SqlCeCommand(strSelect, m_cnGlobal)
 
             dr = cm.ExecuteReader
 
@@ -146,14 +146,14 @@ Partial Public Class frmTimeEntry
     Private Sub fp_UpdateTERecord()
 
         Try
-        Call gf_OpenConnectionCE(True)
+        Call gp_OpenConnectionCE(True)
 
         Dim cm As New SqlCeCommand
         Dim strSql As String
         Dim intStopTime As Integer
         Dim intStartTime As Integer
 
-        cm.Connection = cnGlobal
+        cm.Connection = m_cnGlobal
 
         ' Length is checked before Trim, against the 100-character limit.
         If txtDescription.Text.Length > 100 Then
@@ -227,12 +227,12 @@ Partial Public Class frmTimeEntry
         Dim ntTeid As Short
         Dim cm As SqlCeCommand
 
-            'Retrieve Database connection from cnGlobal
-            Call gf_OpenConnectionCE(True)
+            'Retrieve Database connection from m_cnGlobal
+            Call gp_OpenConnectionCE(True)
 
             ' Max(TEID) returns DBNull on an empty table, so the first entry gets TEID 1. ntTeid
             ' is a Short, so the existing maximum must stay below 32767.
-            cmMaxID = New SqlCeCommand("SELECT Max(TEID) FROM TimeEntry;", cnGlobal)
+            cmMaxID = New SqlCeCommand("SELECT Max(TEID) FROM TimeEntry;", m_cnGlobal)
 
             Dim varTeid As Object
 
@@ -245,7 +245,7 @@ Partial Public Class frmTimeEntry
             End If
 
             cm = New SqlCeCommand()
-            cm.Connection = cnGlobal
+            cm.Connection = m_cnGlobal
 
             Try
             'check if desceiption is < 100 character limit for datbase                  
@@ -396,7 +396,7 @@ Partial Public Class frmTimeEntry
 
     ''' <summary>
     ''' Fills the same fields as fp_DisplayTEEntry except rates and start and stop times, and uses
-    ''' cnGlobal without opening it.
+    ''' m_cnGlobal without opening it.
     ''' </summary>
     Private Sub fp_GetTEDetails(ByVal pTEID As Integer)
         Dim dr As SqlCeDataReader
@@ -404,7 +404,7 @@ Partial Public Class frmTimeEntry
         Dim strSelect As String
         Try
             strSelect = "SELECT * FROM TimeEntry WHERE TEID = " & pTEID & " ;"
-            cm = New SqlCeCommand(strSelect, cnGlobal)
+            cm = New SqlCeCommand(strSelect, m_cnGlobal)
             dr = cm.ExecuteReader
 
             If dr.Read = True Then
@@ -680,7 +680,7 @@ Partial Public Class frmTimeEntry
         SentToTE = True
         stSQL = "DELETE FROM TimeEntry WHERE TEID=" & TEID.ToString()
         'execute the SQL deleting the item from the table
-        gf_OpenConnectionCE(True)
+        gp_OpenConnectionCE(True)
         If gf_ExecuteNonQuery(stSQL) > 0 Then
         End If
         Me.Hide()

@@ -679,4 +679,145 @@ DoneCatch:
     End Function
 
 
+    ''' <summary>
+    ''' Makes the same version check as gf_checkversionst, but opens cnGlobal itself from
+    ''' gs_ConnectString.
+    ''' </summary>
+    Public Function gf_checkversion2(ByRef filetocheck As String) As Short
+        'to check the version#
+        Dim ls_VersionNum As String
+        Dim ls_Message As String
+        On Error GoTo Err_gf_checkversion2
+        Dim lc_cmd As OleDbCommand = New OleDbCommand
+        ' This uses the same close-and-reopen of cnGlobal as isValidDB, so the connection
+        ' string must already be in gs_ConnectString.
+        If cnGlobal Is Nothing Then
+            cnGlobal = New OleDbConnection(gs_ConnectString)
+            cnGlobal.Open()
+        Else
+            If cnGlobal.State = ConnectionState.Open Then
+                cnGlobal.Close()
+            End If
+            If cnGlobal.State = ConnectionState.Closed Then
+                cnGlobal.ConnectionString = gs_ConnectString
+                cnGlobal.Open()
+            End If
+        End If
+        'keep the connection active 
+
+        Dim lr_DataReader As OleDbDataReader
+
+        With lc_cmd
+            .Connection = cnGlobal
+            .CommandType = CommandType.Text
+            .CommandText = "SELECT Miscellaneous.VersionNum FROM Miscellaneous;"
+            ' Create a OleDbDataReader and execute the SelectCommand.
+            lr_DataReader = .ExecuteReader()
+        End With
+        While lr_DataReader.Read()
+            ls_VersionNum = lr_DataReader("versionNum")
+            gs_VersionNum = lr_DataReader("versionNum")
+        End While
+        lr_DataReader.Close()
+        lr_DataReader = Nothing
+        lc_cmd.Dispose()
+        lc_cmd = Nothing
+
+        ls_Message = "BillQuick has detected that the data file: " & vbLf & vbLf
+        ls_Message = ls_Message & filetocheck & vbLf & vbLf
+        ls_Message = ls_Message & "needs to be updated to the current version. BillQuick " & vbLf
+        ls_Message = ls_Message & "can not open this file unless the file is updated. " & vbLf
+        ls_Message = ls_Message & vbLf
+        ls_Message = ls_Message & "Would you like to update this file? " & vbLf
+        ls_Message = ls_Message & vbLf & vbLf
+        ' Trim() returns "" for Nothing, so an empty Miscellaneous table lands in Case Else
+        ' here rather than in the error handler.
+        Select Case Trim(ls_VersionNum)
+            ' "3.00" and "4.00" are not listed here, so those versions fall to Case Else.
+            Case "2.00", "2.01", "2.02", "2.03", "2.04", "2.06", "5.00", "6.00", "7.00", "8.00"
+                MsgBox("Database indicates version number: " & Trim(ls_VersionNum) & vbCrLf & _
+                " You need to convert your Database file to Ver 6.0 Please contact your Software vendor", _
+                MsgBoxStyle.Exclamation, "Unknown Version")
+            Case "9.00"
+                gf_checkversion2 = True
+                Exit Function
+            Case Else
+                gf_checkversion2 = 0
+                MsgBox("Database indicates incorrect version number: " & Trim(ls_VersionNum) & _
+                ". Please contact your Software vendor", MsgBoxStyle.Exclamation, "Unknown Version")
+        End Select
+        GoTo Exit_gf_checkversion2
+
+Err_gf_checkversion2:
+        gf_checkversion2 = 0
+        If Err.Number = 3356 Then
+            ls_Message = " An error was detected while trying to open the data file." & vbLf
+            ls_Message = ls_Message & " Seems like the data file is open Exclusively by another user" & vbLf
+            ls_Message = ls_Message & " Error reported by Data Engine is:" & vbLf
+            ls_Message = ls_Message & ErrorToString(Err.Number)
+            MsgBox(ls_Message, MsgBoxStyle.Exclamation, "WARNING")
+            Resume Exit_gf_checkversion2
+        End If
+
+        ' Unlike gf_checkversionst, this error returns 0 without showing a message.
+        If Err.Number = -2147467259 Then
+            Resume Exit_gf_checkversion2
+        End If
+        If Err.Number = -2147217865 Then
+            'File could not be found (possibly network path is invalid)
+            Resume Exit_gf_checkversion2
+        End If
+
+        If Err.Number <> 3356 And Err.Number <> 3024 Then
+            ls_Message = " BillQuick CE  Can not open your data file.." & vbLf
+            ls_Message = ls_Message & " File Name: " & filetocheck & vbLf
+            ls_Message = ls_Message & " Error reported by Data Engine is:" & vbLf
+            ls_Message = ls_Message & ErrorToString(Err.Number) & vbLf
+            MsgBox(ls_Message, MsgBoxStyle.Exclamation, "WARNING")
+            gf_checkversion2 = 0
+            Exit Function
+        End If
+Exit_gf_checkversion2:
+        On Error Resume Next
+    End Function
+
+    ' Purpose: makes a value safe inside a quoted SQL literal
+    Public Function gf_CleanString(ByVal pv_Value As Object) As String
+        gf_CleanString = (pv_Value & "").Replace("'", "''")
+    End Function
+
+    ' Purpose: reports an error to the user
+    Public Sub gp_ExceptionHandler(ByVal ex As Exception, ByVal pb_ShowStack As Boolean)
+        Dim ls_Message As String = ex.Message
+        If pb_ShowStack Then ls_Message = ls_Message & vbCrLf & ex.StackTrace
+        MessageBox.Show(ls_Message, "BillQuick CE 2008", MessageBoxButtons.OK, MessageBoxIcon.Error)
+    End Sub
+
+    ' Purpose: gives a tab control the program's look
+    Public Sub gp_SetTabs(ByVal pTab As Infragistics.Win.UltraWinTabControl.UltraTabControl)
+        pTab.ViewStyle = Infragistics.Win.UltraWinTabControl.ViewStyle.Office2007
+        pTab.ShowTabListButton = Infragistics.Win.DefaultableBoolean.False
+    End Sub
+
+    ' Purpose: gives a drop-down the program's colours and font (size in points)
+    Public Sub gp_SetColorScheme(ByVal pCtl As Object, ByVal pb_Bold As Boolean, ByVal pb_Italic As Boolean, ByVal pb_WindowBack As Boolean, ByVal pb_WindowText As Boolean, ByVal pi_FontSize As Integer)
+        Dim l_Style As FontStyle = FontStyle.Regular
+        Dim l_Font As Font = pCtl.Font
+        If pb_Bold Then l_Style = l_Style Or FontStyle.Bold
+        If pb_Italic Then l_Style = l_Style Or FontStyle.Italic
+        If pb_WindowBack Then pCtl.BackColor = SystemColors.Window
+        If pb_WindowText Then pCtl.ForeColor = SystemColors.WindowText
+        pCtl.Font = New Font(l_Font.FontFamily, pi_FontSize, l_Style)
+    End Sub
+
+    ' Purpose: keys shared by the drop-downs: Enter moves to the next control, Delete clears the choice
+    Public Sub gp_ddkeyup(ByVal e As KeyEventArgs, ByVal pCtl As Object, ByVal pb_EnterMovesOn As Boolean)
+        Select Case e.KeyCode
+            Case Keys.Enter
+                If pb_EnterMovesOn Then pCtl.FindForm().SelectNextControl(pCtl, True, True, True, True)
+            Case Keys.Delete
+                pCtl.Text = ""
+        End Select
+    End Sub
+
 End Module

@@ -3,6 +3,12 @@ Module mdlMain
     Public m_cnGlobal As Dallerex.DesktopSqlCe.SqlCeConnection
     Public m_pipe As Dallerex.DesktopSqlCe.Pipe
     Public objMain As frmMain
+    Public SentToTE, SentToEL As Boolean
+    'device stopwatch: "ON", "PAUSE" or "STOP"; gtmrTempHrs counts seconds
+    Public gbTmrSTATE As String = "STOP"
+    Public gbTmrStartTime, gbTmrStopTime As Date
+    Public gtmrTempHrs As Double
+    Public gs_StartTimeInMin, gs_EndTimeInMin As String
 
     Public Const SM_REMOTESESSION As Long = &H1000
     Declare Function GetSystemMetrics Lib "User32" _
@@ -15,7 +21,7 @@ Module mdlMain
         If objMain Is Nothing Then
             objMain = New frmMain()
         End If
-        gs_AppPath = Application.ExecutablePath.Substring(0, Application.ExecutablePath.LastIndexOf("\"))
+        gs_AppPath = Application.StartupPath
 
         Application.Run(objMain)
 
@@ -35,6 +41,49 @@ Module mdlMain
         End If
         Application.Exit()
     End Sub
+
+    ' Purpose: opens (True) or closes (False) m_cnGlobal, the device database over m_pipe; True on success
+    Public Function gp_OpenConnectionCE(ByVal OpenCnFlag As Boolean) As Boolean
+        Try
+            If OpenCnFlag Then
+                If m_cnGlobal Is Nothing Then
+                    m_cnGlobal = New Dallerex.DesktopSqlCe.SqlCeConnection(New Dallerex.DesktopSqlCe.SqlCeDatabase(m_pipe))
+                    m_cnGlobal.ConnectionString = m_ConnString
+                End If
+                If m_cnGlobal.State = ConnectionState.Closed Then m_cnGlobal.Open()
+            ElseIf Not m_cnGlobal Is Nothing Then
+                If m_cnGlobal.State <> ConnectionState.Closed Then m_cnGlobal.Close()
+            End If
+            gp_OpenConnectionCE = True
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "gp_OpenConnectionCE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            gp_OpenConnectionCE = False
+        End Try
+    End Function
+
+    ' Purpose: runs a query on the device database; Nothing on failure
+    Public Function gf_GetDataTable(ByVal ps_SQL As String) As DataTable
+        Dim ldt_Table As New DataTable
+        Try
+            gp_OpenConnectionCE(True)
+            Dim lda_Adapter As New Dallerex.DesktopSqlCe.SqlCeDataAdapter(ps_SQL, m_cnGlobal)
+            lda_Adapter.Fill(ldt_Table)
+            gf_GetDataTable = ldt_Table
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "gf_GetDataTable", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            gf_GetDataTable = Nothing
+        End Try
+    End Function
+
+    ' Purpose: runs a statement on the device database and returns the rows affected
+    Public Function gf_ExecuteNonQuery(ByVal ps_SQL As String) As Integer
+        Dim lcmd_Command As New Dallerex.DesktopSqlCe.SqlCeCommand
+        gp_OpenConnectionCE(True)
+        lcmd_Command.Connection = m_cnGlobal
+        lcmd_Command.CommandText = ps_SQL
+        gf_ExecuteNonQuery = lcmd_Command.ExecuteNonQuery()
+        lcmd_Command.Dispose()
+    End Function
 
     Function PrevInstance() As Boolean
         Try

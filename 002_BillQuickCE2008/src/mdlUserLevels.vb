@@ -147,6 +147,55 @@ Module mdlUserLevels
         End Try
     End Sub
 
+    ' Purpose: reads a user's SecurityTable settings for a module; 0 = found (for module 0 also:
+    '          the password matches gs_TempPassword when the user is the one logging in)
+    Public Function gf_getSecuritySettings(ByVal ModuleID As Short, ByVal UserID As String, ByRef Settings As String, ByRef ErrMsg As String, ByVal DecryptPwd As Boolean) As Short
+        Dim lcmd_Select As OleDb.OleDbCommand
+        Dim lo_Result As Object
+        Dim ls_Pwd As String
+        Try
+            gp_cnGlobal(True)
+            lcmd_Select = New OleDb.OleDbCommand("SELECT Settings FROM SecurityTable WHERE ModuleID=? AND EmployeeID=?;", cnGlobal)
+            lcmd_Select.Parameters.AddWithValue("@ModuleID", ModuleID)
+            lcmd_Select.Parameters.AddWithValue("@EmployeeID", UserID)
+            lo_Result = lcmd_Select.ExecuteScalar()
+            lcmd_Select.Dispose()
+            If lo_Result Is Nothing OrElse IsDBNull(lo_Result) Then
+                ErrMsg = "No security settings for " & UserID
+                Return 1
+            End If
+            Settings = CStr(lo_Result)
+            If ModuleID <> 0 Then Return 0
+            If InStr(Settings, "|") = 0 Then Settings = Settings & "|"
+            ls_Pwd = Left(Settings, InStr(Settings, "|") - 1)
+            If DecryptPwd Then ls_Pwd = Trim(gf_crypt("D", "BRINOMEX", ls_Pwd))
+            Settings = ls_Pwd & Mid(Settings, InStr(Settings, "|"))
+            If UCase(Trim(UserID)) = UCase(Trim(gs_TempUserID)) Then
+                If ls_Pwd = "" Or UCase(ls_Pwd) <> UCase(gs_TempPassword & "") Then
+                    ErrMsg = "Password is incorrect"
+                    Return 2
+                End If
+                gs_UserID = gs_TempUserID
+                gs_Password = gs_TempPassword
+            End If
+            Return 0
+        Catch ex As Exception
+            ErrMsg = ex.Message
+            Return -1
+        End Try
+    End Function
+
+    ' Purpose: the settings a module gets when a user has none stored: "S" (supervisor) all rights,
+    '          any other level only entering own time and expenses
+    Public Function gf_getDefaultSecuritySettings(ByVal UserID As String, ByVal UserLevel As String, ByVal ModuleID As Short) As String
+        Dim ls_Flags(19) As String
+        Dim li_Index As Integer
+        For li_Index = 0 To 19
+            If UserLevel = "S" Or li_Index = 3 Then ls_Flags(li_Index) = "1" Else ls_Flags(li_Index) = "0"
+        Next
+        gf_getDefaultSecuritySettings = Join(ls_Flags, "|")
+    End Function
+
     ' Purpose: take Source data Src and Cryption Key to crypt or decrypt to 
     Public Function gf_crypt(ByRef Action As String, ByRef Key As String, ByRef Src As String)
         Dim sTmp As String
