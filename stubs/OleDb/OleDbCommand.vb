@@ -165,7 +165,8 @@ Namespace Global.System.Data.OleDb
             lc_Command.CommandText = If(m_Connection.IsJet, gf_JetToSqlite(m_CommandText), m_CommandText)
             lc_Command.CommandTimeout = m_CommandTimeout
             For Each lp_Parameter As OleDbParameter In m_Parameters
-                lc_Command.Parameters.Add(New SqliteParameter() With {.Value = If(lp_Parameter.Value, DBNull.Value)})
+                If lp_Parameter.Value Is Nothing Then Throw New OleDbException("Parameter ?_" & (lc_Command.Parameters.Count + 1) & " has no default value.", OleDbException.DB_E_ERRORSINCOMMAND)
+                lc_Command.Parameters.Add(New SqliteParameter() With {.Value = lp_Parameter.Value})
             Next
             Return lc_Command
         End Function

@@ -199,9 +199,9 @@ Namespace Global.System.Data.OleDb
                 Dim lc_Sqlite As SqliteConnection = m_Sqlite
                 Dim ls_Catalog As String = m_Catalog
                 If IsSqlServer AndAlso fp_Restriction(restrictions, 0) IsNot Nothing Then
-                    ls_Catalog = fp_Restriction(restrictions, 0)
-                    Dim ls_File As String = fp_CatalogFile(ls_Catalog)
+                    Dim ls_File As String = fp_CatalogFile(fp_Restriction(restrictions, 0))
                     If ls_File Is Nothing Then Return lt_Schema
+                    ls_Catalog = Path.GetFileNameWithoutExtension(ls_File)
                     lc_Sqlite = fp_OpenFile(ls_File)
                 End If
                 Try

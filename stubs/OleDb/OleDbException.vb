@@ -8,7 +8,7 @@ Namespace Global.System.Data.OleDb
     Public NotInheritable Class OleDbException
         Inherits DbException
 
-        Private Const DB_E_ERRORSINCOMMAND As Integer = &H80040E14
+        Friend Const DB_E_ERRORSINCOMMAND As Integer = &H80040E14
 
         Friend Sub New(ByVal message As String, ByVal errorCode As Integer)
             MyBase.New(message)

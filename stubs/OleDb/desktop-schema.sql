@@ -2,10 +2,11 @@
 -- SQL Server catalog, that 002 reaches through System.Data.OleDb), as the OleDb stand-in keeps it
 -- in SQLite: only the tables and columns that 002's code reads and writes.
 -- Create one with:  sqlite3 BillQuick.mdb < stubs/OleDb/desktop-schema.sql
+-- (a SQL Server catalog:  sqlite3 "$BQ_SQLSERVER_DIR/<server>/<catalog>.db" < stubs/OleDb/desktop-schema.sql)
 -- Declared types give the .NET types the provider returns: TEXT -> String (COLLATE NOCASE: Jet and
 -- SQL Server compare text without regard to case), YESNO -> Boolean (stored 0/1; -1 reads True),
 -- CURRENCY -> Decimal, DOUBLE -> Double, INTEGER -> Int64, DATETIME -> DateTime (stored as text
--- 'yyyy-MM-dd HH:mm:ss'), GUID -> Guid (stored as text).
+-- 'yyyy-MM-dd HH:mm:ss.FFFFFFF'), GUID -> Guid (stored as text).
 
 CREATE TABLE Company (CoName TEXT COLLATE NOCASE);
 
