@@ -3,7 +3,6 @@
 ' order they were added (their names are not used). Errors surface as OleDbException.
 ' Jet SQL that SQLite would reject is rewritten first; the program's SQL needs one such rewrite:
 ' a Jet #date# literal becomes the text form that the stand-in stores dates in.
-Imports System.ComponentModel
 Imports System.Data.Common
 Imports System.Globalization
 Imports Mono.Data.Sqlite
@@ -174,7 +173,7 @@ Namespace Global.System.Data.OleDb
         ' Jet's #date# literal (outside quotes; read in the current culture, the one the program
         ' writes Now() into it with) becomes a quoted date in the text form that Mono.Data.Sqlite
         ' stores DateTime values in, so both compare alike.
-        Friend Shared Function gf_JetToSqlite(ByVal ps_Sql As String) As String
+        Private Shared Function gf_JetToSqlite(ByVal ps_Sql As String) As String
             Dim ls_Sql As New Text.StringBuilder()
             Dim lc_Quote As Char = Nothing
             Dim li_Index As Integer = 0
