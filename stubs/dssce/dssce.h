@@ -105,6 +105,26 @@ uint16_t *dssce_utf16(const char *s);      /* malloc'd; NULL gives NULL */
 unsigned short dssce_dbtype_from_decl(const char *decl, unsigned *size, unsigned char *prec,
                                       unsigned char *scale, unsigned *flags);
 
+/* Internal to the stand-in (dssce.c, dssce_db.c) */
+enum { K_PIPE = 1, K_LICENSE, K_DCCMAN, K_DB, K_ROWSET, K_PARAMLIST, K_SQLCMD };
+void dssce_reg_add(void *p, int kind);
+void dssce_reg_del(void *p);
+int dssce_reg_has(void *p, int kind);
+typedef struct { unsigned char *d; int len, cap; } Buf;
+void buf_put(Buf *b, const void *d, int n);
+void buf_i32(Buf *b, int v);
+void buf_i16(Buf *b, int v);
+void buf_str(Buf *b, const char *s);
+uint16_t *dssce_utf16n(const char *s, int len, int *units);
+void dssce_put_wstr(uint16_t *dst, int n, const char *s);
+void dssce_guid_text(const unsigned char *g, char *out);
+int dssce_guid_parse(const char *s, unsigned char *g);
+void dssce_pipe_set_curdb(Pipe *p, void *db);
+void *dssce_pipe_curdb(Pipe *p);
+int dssce_pipe_is_open(Pipe *p);
+void dssce_db_pipe_closed(Pipe *p);     /* dssce_db.c: the pipe closes, its databases with it */
+int dssce_db_write(Pipe *p, int code);  /* dssce_db.c: PipeWrite codes 520, 600-602; 0 if unknown */
+
 /* Provided by dssce_sql.c (dssce_sql.h) */
 char *sqlce_rewrite(sqlite3 *db, const char *sql);
 int sqlce_exec_special(sqlite3 *db, const char *sql, char **errmsg);
