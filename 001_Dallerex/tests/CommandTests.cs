@@ -1,0 +1,169 @@
+using System;
+using System.Data;
+using System.IO;
+using Dallerex.DesktopSqlCe;
+using Xunit;
+
+namespace Dallerex.Tests
+{
+	/// <summary>
+	/// Databases, SQL with parameters, readers, adapters, transactions and device errors.
+	/// </summary>
+	public class CommandTests
+	{
+		static SqlCeConnection NewDatabase(string strSql)
+		{
+			Pipe pipe = TestDevice.Open();
+			SqlCeDatabase db = new SqlCeDatabase(pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
+			Assert.True(db.Create(false));
+			SqlCeConnection conn = new SqlCeConnection(db);
+			if (strSql != null)
+				new SqlCeCommand(strSql, conn).ExecuteNonQuery();
+			return conn;
+		}
+
+		static SqlCeParameter Param(string strName, SqlDbType type, object value)
+		{
+			SqlCeParameter param = new SqlCeParameter(strName, type);
+			param.Value = value;
+			return param;
+		}
+
+		[Fact]
+		public void DatabaseIsCreatedThenOpenedByConnectionString()
+		{
+			string strFile = @"\My Documents\Opened" + Guid.NewGuid().ToString("N") + ".sdf";
+			using (Pipe pipe = TestDevice.Open())
+			{
+				SqlCeDatabase db = new SqlCeDatabase(pipe, strFile);
+				Assert.True(db.Create(false));
+				Assert.True(db.IsOpen);
+				Assert.Equal(3, db.MajorVersion);
+				Assert.False(new SqlCeDatabase(pipe, strFile).Create(false));
+				db.Close();
+			}
+			Assert.True(File.Exists(Path.Combine(TestDevice.Dir, "My Documents", strFile.Substring(14))));
+
+			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile);
+			conn.Open();
+			Assert.Equal(ConnectionState.Open, conn.State);
+			conn.Close();
+			Assert.Equal(ConnectionState.Closed, conn.State);
+		}
+
+		[Fact]
+		public void OpeningAMissingFileFails()
+		{
+			SqlCeConnection conn = new SqlCeConnection(@"Data Source=\My Documents\Missing.sdf");
+			Assert.Throws<InvalidOperationException>(() => conn.Open());
+		}
+
+		[Fact]
+		public void TypedParametersOfEachKindReadBackEqual()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE V (i int, s nvarchar(20), nt ntext, b bit, d datetime, m money, f float, g uniqueidentifier, img image, n numeric(10,2))");
+			Guid g = Guid.NewGuid();
+			DateTime d = new DateTime(2024, 2, 29, 13, 45, 59);
+			string strLong = new string('x', 5000);
+			SqlCeCommand insert = new SqlCeCommand("INSERT INTO V VALUES (@i, @s, @nt, @b, @d, @m, @f, @g, @img, @n)", conn);
+			insert.Parameters.Add(Param("@i", SqlDbType.Int, 42));
+			insert.Parameters.Add(Param("@s", SqlDbType.NVarChar, "héllo"));
+			insert.Parameters.Add(Param("@nt", SqlDbType.NText, strLong));
+			insert.Parameters.Add(Param("@b", SqlDbType.Bit, true));
+			insert.Parameters.Add(Param("@d", SqlDbType.DateTime, d));
+			insert.Parameters.Add(Param("@m", SqlDbType.Money, 12.3456m));
+			insert.Parameters.Add(Param("@f", SqlDbType.Float, 0.125));
+			insert.Parameters.Add(Param("@g", SqlDbType.UniqueIdentifier, g));
+			insert.Parameters.Add(Param("@img", SqlDbType.Image, new byte[] { 1, 2, 0, 255 }));
+			insert.Parameters.Add(Param("@n", SqlDbType.Decimal, -1234.5m));
+			Assert.Equal(1, insert.ExecuteNonQuery());
+
+			SqlCeCommand select = new SqlCeCommand("SELECT i, s, nt, b, d, m, f, g, img, n FROM V WHERE g = @g AND d BETWEEN @from AND @to", conn);
+			select.Parameters.Add(Param("@g", SqlDbType.UniqueIdentifier, g));
+			select.Parameters.Add(Param("@from", SqlDbType.DateTime, d.AddDays(-1)));
+			select.Parameters.Add(Param("@to", SqlDbType.DateTime, d));
+			SqlCeDataReader reader = select.ExecuteReader();
+			Assert.True(reader.Read());
+			Assert.Equal(42, reader.GetInt32(0));
+			Assert.Equal("héllo", reader.GetString(1));
+			Assert.Equal(strLong, reader.GetString(2));
+			Assert.True(reader.GetBoolean(3));
+			Assert.Equal(d, reader.GetDateTime(4));
+			Assert.Equal(12.3456, reader.GetDouble(5));
+			Assert.Equal(0.125, reader.GetDouble(6));
+			Assert.Equal(g, reader.GetGuid(7));
+			Assert.Equal(new byte[] { 1, 2, 0, 255 }, (byte[])reader.GetValue(8));
+			Assert.Equal(-1234.5m, reader.GetDecimal(9));
+			Assert.Equal(typeof(DateTime), reader.GetFieldType(4));
+			Assert.False(reader.Read());
+			reader.Close();
+		}
+
+		[Fact]
+		public void UntypedParameterComparedWithAnIntColumnAndScalar()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE T (Id int, Status nchar(1))");
+			new SqlCeCommand("INSERT INTO T VALUES (1, 'N')", conn).ExecuteNonQuery();
+			new SqlCeCommand("INSERT INTO T VALUES (2, 'N')", conn).ExecuteNonQuery();
+			SqlCeCommand update = new SqlCeCommand("UPDATE T SET Status = 'F' WHERE Id = @TEID", conn);
+			update.Parameters.Add(new SqlCeParameter("@TEID", 2));
+			Assert.Equal(1, update.ExecuteNonQuery());
+			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM T", conn).ExecuteScalar());
+			Assert.Equal("F", new SqlCeCommand("SELECT Status FROM T WHERE Id = 2", conn).ExecuteScalar());
+		}
+
+		[Theory]
+		[InlineData(SqlCeDataReaderMode.Row)]
+		[InlineData(SqlCeDataReaderMode.Bulk)]
+		[InlineData(SqlCeDataReaderMode.Buffered)]
+		public void ReaderReturnsAllRowsInEachMode(SqlCeDataReaderMode mode)
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE R (Id int, Name nvarchar(10))");
+			for (int i = 1; i <= 3; i++)
+				new SqlCeCommand("INSERT INTO R VALUES (" + i + ", 'n" + i + "')", conn).ExecuteNonQuery();
+			SqlCeDataReader reader = new SqlCeCommand("SELECT Id, Name, Id * 2 AS Twice FROM R ORDER BY Id", conn).ExecuteReader();
+			reader.Mode = mode;
+			Assert.Equal(3, reader.FieldCount);
+			Assert.Equal("Twice", reader.GetName(2));
+			int n = 0;
+			while (reader.Read())
+			{
+				n++;
+				Assert.Equal(n, reader.GetInt32(reader.GetOrdinal("ID")));
+				Assert.Equal("n" + n, reader.GetString(1));
+				Assert.Equal(2 * n, reader.GetValue(2));
+			}
+			Assert.Equal(3, n);
+			reader.Close();
+		}
+
+		[Fact]
+		public void RolledBackTransactionLeavesNoRows()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE X (Id int)");
+			SqlCeTransaction tx = conn.BeginTransaction();
+			new SqlCeCommand("INSERT INTO X VALUES (1)", conn).ExecuteNonQuery();
+			tx.Rollback();
+			Assert.Equal(0, new SqlCeCommand("SELECT COUNT(*) FROM X", conn).ExecuteScalar());
+
+			tx = conn.BeginTransaction();
+			new SqlCeCommand("INSERT INTO X VALUES (2)", conn).ExecuteNonQuery();
+			tx.Commit();
+			Assert.Throws<SqlCeException>(() => tx.Commit());
+			Assert.Equal(1, new SqlCeCommand("SELECT COUNT(*) FROM X", conn).ExecuteScalar());
+		}
+
+		[Fact]
+		public void BadStatementsRaiseTheDeviceMessage()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE E (Id int PRIMARY KEY)");
+			SqlCeException e = Assert.Throws<SqlCeException>(() => new SqlCeCommand("SELECT * FROM Nowhere", conn).ExecuteReader());
+			Assert.Equal("no such table: Nowhere", e.Message);
+			e = Assert.Throws<SqlCeException>(() => new SqlCeCommand("SELEKT 1", conn).ExecuteNonQuery());
+			Assert.Contains("syntax error", e.Message);
+			new SqlCeCommand("INSERT INTO E VALUES (1)", conn).ExecuteNonQuery();
+			e = Assert.Throws<SqlCeException>(() => new SqlCeCommand("INSERT INTO E VALUES (1)", conn).ExecuteNonQuery());
+			Assert.Contains("UNIQUE constraint failed", e.Message);
+		}
+	}
+}
