@@ -355,6 +355,20 @@ void dssce_set_error(Pipe *p, int hr, const char *msg)
 	dssce_unlock();
 }
 
+/* the pending device error, handed over (malloc'd) and cleared */
+char *dssce_take_error(Pipe *p, int *hr)
+{
+	char *m = NULL;
+	dssce_lock();
+	if (dssce_pipe(p)) {
+		m = p->err_msg;
+		if (hr) *hr = p->err_hr;
+		p->err_msg = NULL;
+	}
+	dssce_unlock();
+	return m;
+}
+
 static void put_error_list(Buf *b, int hr, const char *msg)
 {
 	if (!msg) { buf_i32(b, 0); return; }

@@ -88,6 +88,8 @@ void dssce_queue(Pipe *p, int code, const void *data, int len);
 void dssce_queue_error(Pipe *p, int code, const void *data, int len);
 /* the device error that the next PipeWrite(30) returns in its 31 reply (hr < 0; msg UTF-8) */
 void dssce_set_error(Pipe *p, int hr, const char *msg);
+/* the pending device error (malloc'd, NULL if none), cleared */
+char *dssce_take_error(Pipe *p, int *hr);
 /* the error-queue payload for (hr, msg): int32 hr, string msg, int32 count=1 + the error; malloc'd */
 unsigned char *dssce_error_payload(int hr, const char *msg, int with_header, int *len);
 

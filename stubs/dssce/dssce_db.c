@@ -515,12 +515,36 @@ typedef struct Rowset {
 	Val *rows;              /* nrows * ncols */
 	int cur, buf_pos, buf_end, next_fetch, fetched;
 	int affected;
+	/* table rowsets: rows read again after writes, the current row kept by its rowid */
+	char *table, *order;
+	int dirty;
+	sqlite3_int64 *rowids, cur_rowid;
+	Val *wbuf;              /* write buffer, ncols */
+	int *wset;
+	Val *keys;              /* seek key values, nidx */
+	int nkeys, next_key;
 } Rowset;
+
+static void tbl_reload(Rowset *r);
+
+static void rs_setcur(Rowset *r, int i)
+{
+	r->cur = i >= 0 && i < r->nrows ? i : -1;
+	if (r->rowids) r->cur_rowid = r->cur >= 0 ? r->rowids[r->cur] : -1;
+}
 
 static Rowset **g_rowsets;
 static int g_nrowsets;
 
 static Rowset *rs_of(void *h) { return dssce_reg_has(h, K_ROWSET) ? (Rowset *)h : NULL; }
+
+/* a live rowset, its rows read again if the table was written */
+static Rowset *rs_get(void *h)
+{
+	Rowset *r = rs_of(h);
+	if (r && r->table && r->dirty) tbl_reload(r);
+	return r;
+}
 
 static Rowset *rs_new(Pipe *p, Db *d, int ncols)
 {
@@ -554,6 +578,9 @@ static void rs_free(Rowset *r)
 	for (int i = 0; i < g_nrowsets; i++)
 		if (g_rowsets[i] == r) { g_rowsets[i] = g_rowsets[--g_nrowsets]; break; }
 	rs_free_rows(r);
+	for (int i = 0; r->wbuf && i < r->ncols; i++) free(r->wbuf[i].d);
+	for (int i = 0; r->keys && i < r->nidx; i++) free(r->keys[i].d);
+	free(r->wbuf); free(r->wset); free(r->keys); free(r->rowids); free(r->table); free(r->order);
 	for (int i = 0; i < r->ncols; i++) { free(r->cols[i].btable); free(r->cols[i].bcol); }
 	free(r->cols);
 	free(r->idx);
@@ -1382,7 +1409,7 @@ static BOOL col_value(Rowset *r, int ord, unsigned char *buf, int n)
 BOOL GetColumnDataI(void *h, int ord, COLUMNDATA *cd)
 {
 	dssce_lock();
-	BOOL ok = col_data(rs_of(h), ord, cd);
+	BOOL ok = col_data(rs_get(h), ord, cd);
 	dssce_unlock();
 	return ok;
 }
@@ -1390,7 +1417,7 @@ BOOL GetColumnDataI(void *h, int ord, COLUMNDATA *cd)
 BOOL GetColumnDataN(void *h, const uint16_t *name, COLUMNDATA *cd)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	BOOL ok = col_data(r, r ? rs_ord_by_name(r, name) : -1, cd);
 	dssce_unlock();
 	return ok;
@@ -1399,7 +1426,7 @@ BOOL GetColumnDataN(void *h, const uint16_t *name, COLUMNDATA *cd)
 BOOL GetColumnValueI(void *h, int ord, unsigned char *buf, int n)
 {
 	dssce_lock();
-	BOOL ok = col_value(rs_of(h), ord, buf, n);
+	BOOL ok = col_value(rs_get(h), ord, buf, n);
 	dssce_unlock();
 	return ok;
 }
@@ -1407,7 +1434,7 @@ BOOL GetColumnValueI(void *h, int ord, unsigned char *buf, int n)
 BOOL GetColumnValueN(void *h, const uint16_t *name, unsigned char *buf, int n)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	BOOL ok = col_value(r, r ? rs_ord_by_name(r, name) : -1, buf, n);
 	dssce_unlock();
 	return ok;
@@ -1416,7 +1443,7 @@ BOOL GetColumnValueN(void *h, const uint16_t *name, unsigned char *buf, int n)
 int GetColumnLenI(void *h, int ord)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	Val *v = r ? rs_val(r, ord) : NULL;
 	int len = v ? v->len : -1;
 	dssce_unlock();
@@ -1436,7 +1463,7 @@ BOOL GetColumnNo(void *h, const uint16_t *name, int *ord)
 int GetRowCount(void *h)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	int n = !r ? 0 : r->ncols ? r->nrows : r->affected;
 	dssce_unlock();
 	return n;
@@ -1446,13 +1473,13 @@ int GetRowCount(void *h)
 static BOOL rs_move(void *ph, void *h, int i, int rel)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	BOOL ok = 0;
 	(void)ph;
 	if (r) {
 		if (rel) i += r->cur;
 		ok = i >= 0 && i < r->nrows;
-		r->cur = ok ? i : -1;
+		rs_setcur(r, i);
 		r->next_fetch = ok ? i : r->nrows;
 	}
 	dssce_unlock();
@@ -1460,7 +1487,7 @@ static BOOL rs_move(void *ph, void *h, int i, int rel)
 }
 
 BOOL MoveFirst(void *ph, void *h) { return rs_move(ph, h, 0, 0); }
-BOOL MoveLast(void *ph, void *h) { Rowset *r = rs_of(h); return rs_move(ph, h, r ? r->nrows - 1 : -1, 0); }
+BOOL MoveLast(void *ph, void *h) { Rowset *r = rs_get(h); return rs_move(ph, h, r ? r->nrows - 1 : -1, 0); }
 BOOL MoveNext(void *ph, void *h) { return rs_move(ph, h, 1, 1); }
 BOOL MovePrev(void *ph, void *h) { return rs_move(ph, h, -1, 1); }
 BOOL MoveRel(void *ph, void *h, int off) { return rs_move(ph, h, off, 1); }
@@ -1469,7 +1496,7 @@ BOOL GetRows(void *ph, void *h, int n)
 {
 	(void)ph;
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	if (r) {
 		int start = r->next_fetch < 0 ? 0 : r->next_fetch;
 		r->buf_pos = start;
@@ -1485,7 +1512,7 @@ BOOL GetRows(void *ph, void *h, int n)
 BOOL GetAllRows(void *ph, void *h)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	if (r) r->next_fetch = 0;
 	BOOL ok = r && GetRows(ph, h, r->nrows);
 	dssce_unlock();
@@ -1495,11 +1522,11 @@ BOOL GetAllRows(void *ph, void *h)
 int GetNextRow(void *ph, void *h)
 {
 	dssce_lock();
-	Rowset *r = rs_of(h);
+	Rowset *r = rs_get(h);
 	int rc = -1;
 	if (r) {
 		if (!r->fetched) GetAllRows(ph, h);
-		if (r->buf_pos < r->buf_end) { r->cur = r->buf_pos++; rc = 0; }
+		if (r->buf_pos < r->buf_end) { rs_setcur(r, r->buf_pos++); rc = 0; }
 		else rc = 1;
 	}
 	dssce_unlock();
@@ -1596,4 +1623,435 @@ int dssce_db_write(Pipe *p, int code)
 	else { dssce_queue(p, CMD_OK, NULL, 0); return 1; }
 	dssce_queue(p, CMD_ERROROCCURRED, NULL, 0);
 	return 1;
+}
+
+/* ------------------------------------------------------------------------------ table rowsets */
+
+#define DB_E_NOINDEX        ((int)0x80040E35)
+#define DB_E_BADBOOKMARK    ((int)0x80040E0E)
+enum { DBSEEK_FIRSTEQ = 1, DBSEEK_LASTEQ = 2, DBSEEK_AFTEREQ = 4, DBSEEK_AFTER = 8, DBSEEK_BEFOREEQ = 0x10, DBSEEK_BEFORE = 0x20 };
+
+static void tbl_reload(Rowset *r)
+{
+	sqlite3 *db = r->db ? r->db->db : NULL;
+	sqlite3_stmt *st;
+	Buf q = { 0 };
+	char *part;
+	int cap = 0, n = 0;
+	rs_free_rows(r);
+	free(r->rowids);
+	r->rowids = NULL;
+	r->dirty = 0;
+	buf_put(&q, "SELECT rowid", 12);
+	for (int i = 1; i < r->ncols; i++) {
+		part = sqlite3_mprintf(", \"%w\"", r->cols[i].name);
+		buf_put(&q, part, strlen(part));
+		sqlite3_free(part);
+	}
+	part = sqlite3_mprintf(" FROM \"%w\" ORDER BY %s rowid", r->table, r->order);
+	buf_put(&q, part, strlen(part) + 1);
+	sqlite3_free(part);
+	if (db && sqlite3_prepare_v2(db, (char *)q.d, -1, &st, NULL) == SQLITE_OK) {
+		while (sqlite3_step(st) == SQLITE_ROW) {
+			if (n == cap) {
+				cap = cap ? cap * 2 : 64;
+				r->rows = realloc(r->rows, (size_t)cap * r->ncols * sizeof(Val));
+				r->rowids = realloc(r->rowids, cap * sizeof(sqlite3_int64));
+			}
+			Val *row = &r->rows[(size_t)n * r->ncols];
+			memset(row, 0, r->ncols * sizeof(Val));
+			r->rowids[n] = sqlite3_column_int64(st, 0);
+			int32_t bm = (int32_t)r->rowids[n];
+			set_val(&row[0], &bm, 4);
+			for (int i = 1; i < r->ncols; i++) to_ole(&row[i], sqlite3_column_value(st, i), &r->cols[i]);
+			n++;
+		}
+		sqlite3_finalize(st);
+	}
+	free(q.d);
+	r->nrows = n;
+	int cur = -1;
+	for (int i = 0; i < n && r->cur_rowid >= 0; i++) if (r->rowids[i] == r->cur_rowid) { cur = i; break; }
+	rs_setcur(r, cur);
+}
+
+static void col_from_decl(Col *c, const char *name, const char *decl, int notnull, int pk)
+{
+	snprintf(c->name, sizeof c->name, "%s", name);
+	c->type = dssce_dbtype_from_decl(decl, &c->size, &c->prec, &c->scale, &c->flags);
+	if (!c->type) { c->type = DBTYPE_WSTR; c->size = 4000; }
+	c->flags |= COLFLAG_WRITE | (notnull ? 0 : COLFLAG_NULLABLE | COLFLAG_MAYBENULL) | (pk ? COLFLAG_KEY : 0);
+}
+
+/* a table rowset: I4 bookmark (rowid) at ordinal 0, columns 1..n, the index's key columns after */
+void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err)
+{
+	Rowset *r = NULL;
+	sqlite3_stmt *st;
+	char *t = dssce_utf8(table), *ix = dssce_utf8(index), *q;
+	if (err) *err = 0;
+	dssce_lock();
+	Pipe *p = dssce_pipe(ph);
+	Db *d = p ? db_of(dssce_pipe_curdb(p)) : NULL;
+	if (!p || !dssce_pipe_is_open(p)) { if (err) *err = E_FAIL; goto out; }
+	if (!d || !d->db) { fail(p, E_FAIL, "The database is not open."); if (err) *err = E_FAIL; goto out; }
+	Col cols[1025];
+	int nc = 1, npk = 0, pkcol[1024];
+	memset(cols, 0, sizeof cols);
+	q = sqlite3_mprintf("PRAGMA table_info(\"%w\")", t ? t : "");
+	if (sqlite3_prepare_v2(d->db, q, -1, &st, NULL) == SQLITE_OK) {
+		while (sqlite3_step(st) == SQLITE_ROW && nc < 1025) {
+			int pk = sqlite3_column_int(st, 5);
+			col_from_decl(&cols[nc], (const char *)sqlite3_column_text(st, 1), (const char *)sqlite3_column_text(st, 2), sqlite3_column_int(st, 3) || pk, pk);
+			cols[nc].ordinal = nc;
+			cols[nc].btable = strdup(t);
+			cols[nc].bcol = strdup(cols[nc].name);
+			if (pk > 0 && pk <= 1024) { pkcol[pk - 1] = nc; if (pk > npk) npk = pk; }
+			nc++;
+		}
+		sqlite3_finalize(st);
+	}
+	sqlite3_free(q);
+	if (nc == 1) {
+		fail(p, DB_E_NOTABLE, "The specified table does not exist. [ %s ]", t ? t : "");
+		if (err) *err = DB_E_NOTABLE;
+		goto out;
+	}
+	/* the index's key columns (an index of the table, or the primary key by its PK name) */
+	int kcol[1024], kdesc[1024], nk = 0;
+	if (ix && *ix) {
+		q = sqlite3_mprintf("SELECT x.cid, x.desc FROM pragma_index_list(\"%w\") l, pragma_index_xinfo(l.name) x "
+			"WHERE l.name = %Q COLLATE NOCASE AND x.key ORDER BY x.seqno", t, ix);
+		if (sqlite3_prepare_v2(d->db, q, -1, &st, NULL) == SQLITE_OK) {
+			while (sqlite3_step(st) == SQLITE_ROW && nk < 1024) {
+				kcol[nk] = sqlite3_column_int(st, 0) + 1;
+				kdesc[nk++] = sqlite3_column_int(st, 1);
+			}
+			sqlite3_finalize(st);
+		}
+		sqlite3_free(q);
+		if (!nk && npk && !strncasecmp(ix, "PK", 2))
+			for (nk = 0; nk < npk; nk++) { kcol[nk] = pkcol[nk]; kdesc[nk] = 0; }
+		if (!nk) {
+			fail(p, DB_E_NOINDEX, "The specified index does not exist. [ %s ]", ix);
+			if (err) *err = DB_E_NOINDEX;
+			for (int i = 1; i < nc; i++) { free(cols[i].btable); free(cols[i].bcol); }
+			goto out;
+		}
+	}
+	r = rs_new(p, d, nc);
+	memcpy(r->cols, cols, nc * sizeof(Col));
+	r->cols[0].type = DBTYPE_I4;
+	r->cols[0].size = 4;
+	r->cols[0].prec = 10;
+	r->cols[0].flags = 0x1 | COLFLAG_FIXED;          /* DBCOLUMNFLAGS_ISBOOKMARK */
+	r->bookmark = 1;
+	r->nType = RS_TABLE;
+	r->iIndex = 0;
+	r->table = strdup(t);
+	r->nidx = nk;
+	r->idx = calloc(nk + 1, sizeof(Col));
+	r->keys = calloc(nk + 1, sizeof(Val));
+	Buf ob = { 0 };
+	for (int k = 0; k < nk; k++) {
+		r->idx[k] = r->cols[kcol[k]];
+		r->idx[k].btable = r->idx[k].bcol = NULL;
+		char *part = sqlite3_mprintf("\"%w\"%s, ", r->cols[kcol[k]].name, kdesc[k] ? " DESC" : "");
+		buf_put(&ob, part, strlen(part));
+		sqlite3_free(part);
+	}
+	buf_put(&ob, "", 1);
+	r->order = (char *)ob.d;
+	r->wbuf = calloc(nc, sizeof(Val));
+	r->wset = calloc(nc, sizeof(int));
+	r->cur_rowid = -1;
+	tbl_reload(r);
+out:
+	dssce_unlock();
+	free(t);
+	free(ix);
+	return r;
+}
+
+static Rowset *tbl_of(void *h) { Rowset *r = rs_of(h); return r && r->table ? r : NULL; }
+
+BOOL TableIgnore(void *h)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	for (int i = 0; r && i < r->ncols; i++) { set_null(&r->wbuf[i]); r->wset[i] = 0; }
+	dssce_unlock();
+	return r != NULL;
+}
+
+BOOL SetColumnValueI(void *h, int ord, const unsigned char *d, int n)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	int ok = r && ord >= 1 && ord < r->ncols && (d || n <= 0);
+	if (ok) { set_val(&r->wbuf[ord], d, n > 0 ? n : 0); r->wset[ord] = 1; }
+	dssce_unlock();
+	return ok;
+}
+
+int SetColumnStatusI(void *h, int ord, int status)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	int ok = r && ord >= 1 && ord < r->ncols;
+	if (ok && status == 3) { set_null(&r->wbuf[ord]); r->wset[ord] = 1; }
+	else if (ok && status == 0xD) r->wset[ord] = 0;       /* DBSTATUS_S_DEFAULT */
+	dssce_unlock();
+	return ok;
+}
+
+int RowsetCopyColumnI(void *src, int sord, void *tgt, int tord)
+{
+	dssce_lock();
+	Rowset *s = rs_get(src), *t = tbl_of(tgt);
+	Val *v = s ? rs_val(s, sord) : NULL;
+	int ok = v && t && tord >= 1 && tord < t->ncols;
+	if (ok) {
+		if (v->null) set_null(&t->wbuf[tord]); else set_val(&t->wbuf[tord], v->d, v->len);
+		t->wset[tord] = 1;
+	}
+	dssce_unlock();
+	return ok;
+}
+
+/* run an INSERT (rowid < 0) or an UPDATE of the row with that rowid from the write buffer */
+static int tbl_write(Rowset *r, sqlite3_int64 rowid)
+{
+	sqlite3 *db = r->db && r->db->db ? r->db->db : NULL;
+	sqlite3_stmt *st;
+	Buf q = { 0 }, v = { 0 };
+	char *part;
+	int n = 0, rc;
+	if (!db) { fail(r->pipe, E_FAIL, "The database is not open."); return 0; }
+	part = rowid < 0 ? sqlite3_mprintf("INSERT INTO \"%w\" (", r->table) : sqlite3_mprintf("UPDATE \"%w\" SET ", r->table);
+	buf_put(&q, part, strlen(part));
+	sqlite3_free(part);
+	for (int i = 1; i < r->ncols; i++) {
+		if (!r->wset[i]) continue;
+		part = sqlite3_mprintf(rowid < 0 ? "%s\"%w\"" : "%s\"%w\" = ?", n ? ", " : "", r->cols[i].name);
+		buf_put(&q, part, strlen(part));
+		sqlite3_free(part);
+		buf_put(&v, n ? ", ?" : "?", n ? 3 : 1);
+		n++;
+	}
+	if (rowid < 0) {
+		if (n) { buf_put(&q, ") VALUES (", 10); buf_put(&q, v.d, v.len); buf_put(&q, ")", 1); }
+		else { q.len = 0; part = sqlite3_mprintf("INSERT INTO \"%w\" DEFAULT VALUES", r->table); buf_put(&q, part, strlen(part)); sqlite3_free(part); }
+	} else {
+		if (!n) { free(q.d); free(v.d); return 1; }
+		part = sqlite3_mprintf(" WHERE rowid = %lld", (long long)rowid);
+		buf_put(&q, part, strlen(part));
+		sqlite3_free(part);
+	}
+	buf_put(&q, "", 1);
+	free(v.d);
+	char *rw = sqlce_rewrite(db, (char *)q.d);
+	rc = sqlite3_prepare_v2(db, rw ? rw : (char *)q.d, -1, &st, NULL);
+	free(rw);
+	free(q.d);
+	if (rc == SQLITE_OK) {
+		for (int i = 1, k = 1; i < r->ncols; i++)
+			if (r->wset[i]) { bind_ole(st, k++, r->cols[i].type, r->wbuf[i].d, r->wbuf[i].len, r->wbuf[i].null); }
+		rc = sqlite3_step(st);
+		sqlite3_finalize(st);
+		if (rc == SQLITE_DONE) rc = SQLITE_OK;
+	}
+	if (rc != SQLITE_OK) { fail(r->pipe, hr_of(rc), "%s", sqlite3_errmsg(db)); return 0; }
+	r->cur_rowid = rowid < 0 ? sqlite3_last_insert_rowid(db) : rowid;
+	r->dirty = 1;
+	for (int i = 0; i < g_nrowsets; i++)
+		if (g_rowsets[i]->table && g_rowsets[i]->db == r->db && !strcasecmp(g_rowsets[i]->table, r->table)) g_rowsets[i]->dirty = 1;
+	return 1;
+}
+
+/* Defer: one reply per row, queued before the call returns (10, or 31 with the error) */
+static void report(Rowset *r, int ok, int mode)
+{
+	if (mode != 1) return;
+	if (ok) { dssce_queue(r->pipe, CMD_OK, NULL, 0); return; }
+	int len, hr = g_last_hr;
+	char *msg = dssce_take_error(r->pipe, &hr);
+	unsigned char *e = dssce_error_payload(hr, msg ? msg : "The row was not written.", 0, &len);
+	dssce_queue(r->pipe, CMD_OLEDBERROR, e, len);
+	free(e);
+	free(msg);
+}
+
+BOOL TableInsert(void *ph, void *h, int mode)
+{
+	dssce_lock();
+	Rowset *r = dssce_pipe(ph) ? tbl_of(h) : NULL;
+	int ok = r && tbl_write(r, -1);
+	if (r) report(r, ok, mode);
+	dssce_unlock();
+	return ok;
+}
+
+static int tbl_current(Rowset *r)
+{
+	if (r->dirty) tbl_reload(r);
+	if (r->cur < 0) fail(r->pipe, DB_E_BADBOOKMARK, "There is no current row.");
+	return r->cur >= 0;
+}
+
+BOOL TableUpdate(void *ph, void *h, int mode)
+{
+	dssce_lock();
+	Rowset *r = dssce_pipe(ph) ? tbl_of(h) : NULL;
+	int ok = r && tbl_current(r) && tbl_write(r, r->cur_rowid);
+	if (r) report(r, ok, mode);
+	dssce_unlock();
+	return ok;
+}
+
+BOOL SetRowData(void *ph, void *h, int code, BOOL okFail)
+{
+	(void)code; (void)okFail;
+	return TableUpdate(ph, h, 0);
+}
+
+BOOL TableDelete(void *ph, void *h)
+{
+	dssce_lock();
+	Rowset *r = dssce_pipe(ph) ? tbl_of(h) : NULL;
+	int ok = r && tbl_current(r);
+	if (ok) {
+		char *q = sqlite3_mprintf("DELETE FROM \"%w\" WHERE rowid = %lld", r->table, (long long)r->cur_rowid);
+		ok = sqlite3_exec(r->db->db, q, NULL, NULL, NULL) == SQLITE_OK;
+		sqlite3_free(q);
+		if (!ok) fail(r->pipe, hr_of(sqlite3_errcode(r->db->db)), "%s", sqlite3_errmsg(r->db->db));
+		else {
+			r->cur_rowid = -1;
+			for (int i = 0; i < g_nrowsets; i++)
+				if (g_rowsets[i]->table && g_rowsets[i]->db == r->db && !strcasecmp(g_rowsets[i]->table, r->table)) g_rowsets[i]->dirty = 1;
+		}
+	}
+	dssce_unlock();
+	return ok;
+}
+
+/* read the current row again from the table */
+BOOL GetRowData(void *ph, void *h, int code)
+{
+	(void)code;
+	dssce_lock();
+	Rowset *r = dssce_pipe(ph) ? tbl_of(h) : NULL;
+	if (r) r->dirty = 1;
+	int ok = r && tbl_current(r);
+	dssce_unlock();
+	return ok;
+}
+
+/* a failed MoveBook leaves no current row */
+BOOL MoveBook(void *ph, void *h, uint32_t bm)
+{
+	(void)ph;
+	dssce_lock();
+	Rowset *r = rs_get(h);
+	int i = -1;
+	for (int k = 0; r && r->rowids && k < r->nrows; k++) if ((uint32_t)r->rowids[k] == bm) { i = k; break; }
+	if (r) { rs_setcur(r, i); r->next_fetch = i >= 0 ? i : r->nrows; }
+	dssce_unlock();
+	return i >= 0;
+}
+
+int SetSeekValueI(void *h, int k, const unsigned char *d, int n)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	int ok = r && k >= 0 && k < r->nidx;
+	if (ok) {
+		set_val(&r->keys[k], d, n > 0 ? n : 0);
+		if (k + 1 > r->nkeys) r->nkeys = k + 1;
+		r->next_key = k + 1;
+	}
+	dssce_unlock();
+	return ok;
+}
+
+int SetSeekStatusI(void *h, uint32_t status)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	int ok = r && r->next_key < r->nidx;
+	if (ok) {
+		if (status == 3) set_null(&r->keys[r->next_key]);
+		r->next_key++;
+		if (r->next_key > r->nkeys) r->nkeys = r->next_key;
+	}
+	dssce_unlock();
+	return ok;
+}
+
+/* find the row by the key values set, in index order; 1 found and current */
+int Seek(void *ph, void *h, uint32_t opts)
+{
+	int found = 0;
+	dssce_lock();
+	Rowset *r = dssce_pipe(ph) ? rs_get(h) : NULL;
+	if (r && r->table && r->nkeys > 0 && r->db && r->db->db) {
+		Buf q = { 0 };
+		char *part = sqlite3_mprintf("SELECT rowid FROM \"%w\" WHERE ", r->table);
+		int last = opts & (DBSEEK_LASTEQ | DBSEEK_BEFOREEQ | DBSEEK_BEFORE);
+		const char *op = opts & DBSEEK_AFTEREQ ? ">=" : opts & DBSEEK_AFTER ? ">" : opts & DBSEEK_BEFOREEQ ? "<="
+			: opts & DBSEEK_BEFORE ? "<" : NULL;
+		buf_put(&q, part, strlen(part));
+		sqlite3_free(part);
+		if (!op) {
+			for (int k = 0; k < r->nkeys; k++) {
+				part = sqlite3_mprintf("%s\"%w\" IS ?", k ? " AND " : "", r->idx[k].name);
+				buf_put(&q, part, strlen(part));
+				sqlite3_free(part);
+			}
+		} else {
+			buf_put(&q, "(", 1);
+			for (int k = 0; k < r->nkeys; k++) {
+				part = sqlite3_mprintf("%s\"%w\"", k ? ", " : "", r->idx[k].name);
+				buf_put(&q, part, strlen(part));
+				sqlite3_free(part);
+			}
+			part = sqlite3_mprintf(") %s (", op);
+			buf_put(&q, part, strlen(part));
+			sqlite3_free(part);
+			for (int k = 0; k < r->nkeys; k++) buf_put(&q, k ? ", ?" : "?", k ? 3 : 1);
+			buf_put(&q, ")", 1);
+		}
+		/* index order (or its reverse for the Last and Before options) */
+		Buf ob = { 0 };
+		for (int k = 0; k < r->nidx; k++) {
+			part = sqlite3_mprintf("\"%w\" %s, ", r->idx[k].name, last ? "DESC" : "ASC");
+			buf_put(&ob, part, strlen(part));
+			sqlite3_free(part);
+		}
+		buf_put(&ob, "", 1);
+		part = sqlite3_mprintf(" ORDER BY %s rowid %s LIMIT 1", (char *)ob.d, last ? "DESC" : "ASC");
+		buf_put(&q, part, strlen(part) + 1);
+		sqlite3_free(part);
+		free(ob.d);
+		sqlite3_stmt *st;
+		if (sqlite3_prepare_v2(r->db->db, (char *)q.d, -1, &st, NULL) == SQLITE_OK) {
+			for (int k = 0; k < r->nkeys; k++) bind_ole(st, k + 1, r->idx[k].type, r->keys[k].d, r->keys[k].len, r->keys[k].null);
+			if (sqlite3_step(st) == SQLITE_ROW) {
+				r->cur_rowid = sqlite3_column_int64(st, 0);
+				found = 1;
+			}
+			sqlite3_finalize(st);
+		} else fail(r->pipe, E_FAIL, "%s", sqlite3_errmsg(r->db->db));
+		free(q.d);
+		if (!found) r->cur_rowid = -1;
+		tbl_reload(r);
+		found = found && r->cur >= 0;
+		r->next_fetch = r->cur >= 0 ? r->cur : r->nrows;
+	}
+	if (r) {
+		for (int k = 0; k < r->nidx; k++) set_null(&r->keys[k]);
+		r->nkeys = r->next_key = 0;
+	}
+	dssce_unlock();
+	return found;
 }

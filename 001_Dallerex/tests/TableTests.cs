@@ -1,0 +1,142 @@
+using System;
+using System.Collections.Generic;
+using Dallerex.Data;
+using Dallerex.DesktopSqlCe;
+using Xunit;
+
+namespace Dallerex.Tests
+{
+	/// <summary>
+	/// Direct table access: table rowsets, seek, writes, SqlCeInsert and SqlCeBatchInsert.
+	/// </summary>
+	public class TableTests
+	{
+		static SqlCeDatabase NewDatabase(params string[] statements)
+		{
+			SqlCeDatabase db = new SqlCeDatabase(TestDevice.Open(), @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
+			Assert.True(db.Create(false));
+			SqlCeConnection conn = new SqlCeConnection(db);
+			foreach (string strSql in statements)
+				new SqlCeCommand(strSql, conn).ExecuteNonQuery();
+			return db;
+		}
+
+		static SqlCeDatabase Employees()
+		{
+			return NewDatabase("CREATE TABLE Emp (Id int NOT NULL, Dept nvarchar(10), Name nvarchar(20))",
+				"CREATE INDEX IX_Dept ON Emp (Dept, Id)",
+				"INSERT INTO Emp VALUES (1, 'B', 'Bea')", "INSERT INTO Emp VALUES (2, 'A', 'Al')",
+				"INSERT INTO Emp VALUES (3, 'B', 'Bo')", "INSERT INTO Emp VALUES (4, 'C', 'Cy')");
+		}
+
+		[Fact]
+		public void TableOnAnIndexIsReadInIndexOrderAndSeeks()
+		{
+			SqlCeRowset rs = new SqlCeTable(Employees(), "Emp").Open("IX_Dept");
+			Assert.True(rs.HasBookmark);
+			Assert.Equal(2, rs.SeekColumns.Count);
+			Assert.Equal(4, rs.RowCount);
+			List<string> names = new List<string>();
+			for (bool b = rs.MoveFirst(); b; b = rs.MoveNext())
+				names.Add(rs.GetString("Name"));
+			Assert.Equal(new[] { "Al", "Bea", "Bo", "Cy" }, names);
+
+			Assert.True(rs.Seek(DbSeekOptions.FirstEqual, new object[] { "B", 3 }));
+			Assert.Equal("Bo", rs.GetString("Name"));
+			Assert.True(rs.Seek(DbSeekOptions.FirstEqual, new object[] { "B" }));
+			Assert.Equal("Bea", rs.GetString("Name"));
+			Assert.True(rs.MoveNext());
+			Assert.Equal("Bo", rs.GetString("Name"));
+			Assert.True(rs.Seek(DbSeekOptions.LastEqual, new object[] { "B" }));
+			Assert.Equal("Bo", rs.GetString("Name"));
+			Assert.True(rs.Seek(DbSeekOptions.After, new object[] { "B", 3 }));
+			Assert.Equal("Cy", rs.GetString("Name"));
+			Assert.True(rs.Seek(DbSeekOptions.BeforeEqual, new object[] { "B", 2 }));
+			Assert.Equal("Bea", rs.GetString("Name"));
+			Assert.True(rs.Seek(DbSeekOptions.Before, new object[] { "B" }));
+			Assert.Equal("Al", rs.GetString("Name"));
+			Assert.False(rs.Seek(DbSeekOptions.FirstEqual, new object[] { "Z" }));
+			Assert.False(rs.Seek(DbSeekOptions.FirstEqual, new object[] { null }));
+			rs.Close();
+		}
+
+		[Fact]
+		public void OpeningAMissingTableOrIndexRaisesTheDeviceError()
+		{
+			SqlCeDatabase db = Employees();
+			Assert.Throws<SqlCeException>(() => new SqlCeTable(db, "Nope").Open());
+			SqlCeException e = Assert.Throws<SqlCeException>(() => new SqlCeTable(db, "Emp").Open("IX_None"));
+			Assert.Contains("IX_None", e.Message);
+		}
+
+		[Fact]
+		public void RowsetInsertsUpdatesAndDeletesRowsByBookmark()
+		{
+			SqlCeDatabase db = Employees();
+			SqlCeRowset rs = new SqlCeTable(db, "Emp").Open();
+			rs.PrepareRow();
+			rs.SetValue(1, 5);
+			rs.SetValue(3, "Di");
+			Assert.True(rs.Insert());
+			rs.GetRowData();
+			Assert.True(rs.IsNull(2));
+			uint bm = Convert.ToUInt32(rs.GetValue(0));
+
+			Assert.True(rs.MoveFirst());
+			Assert.True(rs.MoveToBookmark(bm));
+			Assert.Equal("Di", rs.GetString("Name"));
+			rs.PrepareRow();
+			rs.SetValue(2, "D");
+			Assert.True(rs.Update());
+			Assert.Equal("D", new SqlCeCommand("SELECT Dept FROM Emp WHERE Id = 5", new SqlCeConnection(db)).ExecuteScalar());
+
+			Assert.True(rs.MoveToBookmark(bm));
+			Assert.True(rs.Delete());
+			Assert.False(rs.MoveToBookmark(bm));
+			Assert.False(rs.Delete());
+			rs.PrepareRow();
+			Assert.False(rs.Update());
+			Assert.Equal(4, rs.RowCount);
+			rs.Close();
+		}
+
+		[Fact]
+		public void SqlCeInsertAddsRowsAndReportsFailures()
+		{
+			SqlCeDatabase db = NewDatabase("CREATE TABLE P (Id int NOT NULL PRIMARY KEY, Name nvarchar(20))");
+			SqlCeInsert insert = new SqlCeInsert(db);
+			insert.Open("P");
+			insert.SetValue(1, 1);
+			insert.SetValue("Name", "one");
+			insert.Insert();
+			insert.SetValue(1, 1);
+			SqlCeException e = Assert.Throws<SqlCeException>(() => insert.Insert());
+			Assert.Contains("UNIQUE", e.Message);
+			insert.Close();
+			Assert.Equal("one", new SqlCeCommand("SELECT Name FROM P", new SqlCeConnection(db)).ExecuteScalar());
+		}
+
+		[Theory]
+		[InlineData(SqlCeReportError.Sync)]
+		[InlineData(SqlCeReportError.Defer)]
+		public void BatchInsertReportsEachRowWithOneFailing(SqlCeReportError mode)
+		{
+			SqlCeDatabase db = NewDatabase("CREATE TABLE Src (Id int, Name nvarchar(20))",
+				"INSERT INTO Src VALUES (1, 'a')", "INSERT INTO Src VALUES (1, 'dup')", "INSERT INTO Src VALUES (2, 'b')",
+				"CREATE TABLE Tgt (Id int NOT NULL PRIMARY KEY, Name nvarchar(20))");
+			SqlCeConnection conn = new SqlCeConnection(db);
+			List<Exception> results = new List<Exception>();
+			SqlCeBatchInsert batch = new SqlCeBatchInsert(db);
+			batch.ReportError = mode;
+			batch.RowInserted += (s, e) => results.Add(e.Exception);
+			batch.Open("Tgt");
+			batch.Execute(new SqlCeCommand("SELECT Id, Name FROM Src ORDER BY Name", conn).ExecuteReader());
+			batch.Close();
+			Assert.Equal(3, results.Count);
+			Assert.Null(results[0]);
+			Assert.Contains("UNIQUE", results[2].Message);
+			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM Tgt", conn).ExecuteScalar());
+			Assert.Equal(0, db.GetPipe().MessageCount);
+		}
+	}
+}
