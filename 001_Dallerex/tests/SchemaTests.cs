@@ -92,6 +92,8 @@ namespace Dallerex.Tests
 			Assert.False(db.AlterIdentity("Sales", "Total", 1, 1));
 			Run(db, "INSERT INTO Sales (Total) VALUES (1)", "INSERT INTO Sales (Total) VALUES (2)");
 			Assert.Equal(110, Convert.ToInt32(Scalar(db, "SELECT MAX(OrderId) FROM Sales")));
+			Run(db, "INSERT INTO Sales (OrderId, Total) VALUES (500, 3)", "INSERT INTO Sales (Total) VALUES (4)");
+			Assert.Equal(510, Convert.ToInt32(Scalar(db, "SELECT OrderId FROM Sales WHERE Total = 4")));
 			Assert.Equal(100, Load(db, "Sales").Columns["OrderId"].Seed);
 		}
 

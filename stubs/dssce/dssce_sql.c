@@ -309,7 +309,8 @@ static int ident_info(sqlite3 *db, const char *tbl, const char *col, int *seed, 
 }
 
 /* make tbl.col an identity column: the next row inserted without a value gets seed, then
-   seed + incr, ... The trigger finds its metadata row by rowid, so renames keep it working. */
+   seed + incr, ...; a row inserted with a value past the next one moves the next one on. The
+   trigger finds its metadata row by rowid, so renames keep it working. */
 static int ident_register(sqlite3 *db, const char *tbl, const char *col, long long seed, long long incr, char **err)
 {
 	sqlite3_stmt *st;
@@ -330,10 +331,11 @@ static int ident_register(sqlite3 *db, const char *tbl, const char *col, long lo
 			sqlite3_finalize(st);
 		}
 	}
-	char *trg = sqlite3_mprintf("CREATE TRIGGER IF NOT EXISTS \"__dssce_id_%lld\" AFTER INSERT ON \"%w\" FOR EACH ROW "
-		"WHEN NEW.\"%w\" IS NULL BEGIN UPDATE \"%w\" SET \"%w\" = (SELECT next FROM __dssce_identity WHERE rowid=%lld) "
-		"WHERE rowid=NEW.rowid; UPDATE __dssce_identity SET next=next+incr WHERE rowid=%lld; END",
-		id, tbl, col, tbl, col, id, id);
+	char *trg = sqlite3_mprintf("CREATE TRIGGER IF NOT EXISTS \"__dssce_id_%lld\" AFTER INSERT ON \"%w\" FOR EACH ROW BEGIN "
+		"UPDATE \"%w\" SET \"%w\" = (SELECT next FROM __dssce_identity WHERE rowid=%lld) WHERE rowid=NEW.rowid AND NEW.\"%w\" IS NULL; "
+		"UPDATE __dssce_identity SET next = CASE WHEN NEW.\"%w\" IS NULL THEN next + incr "
+		"WHEN (incr > 0 AND NEW.\"%w\" >= next) OR (incr < 0 AND NEW.\"%w\" <= next) THEN NEW.\"%w\" + incr ELSE next END WHERE rowid=%lld; END",
+		id, tbl, tbl, col, id, col, col, col, col, col, id);
 	int ok = id && exec(db, trg, err);
 	sqlite3_free(trg);
 	return ok;
