@@ -52,6 +52,25 @@ namespace Dallerex.Tests
 		}
 
 		[Fact]
+		public void SqlCeSyntaxTheProjectSendsRuns()
+		{
+			SqlCeDatabase db = NewDatabase(NewFile());
+			Run(db, "CREATE TABLE TimeEntry (TEID int, TESendStatus nchar(1), Memo ntext)",
+				"INSERT INTO TimeEntry VALUES (1, '0', 'a'), (2, '0', 'b')");
+			SqlCeCommand update = new SqlCeCommand("UPDATE TimeEntry SET TimeEntry.TESendStatus = 'F' WHERE TimeEntry.TEID = @TEID", new SqlCeConnection(db));
+			SqlCeParameter param = (SqlCeParameter)update.CreateParameter();
+			param.ParameterName = "@TEID";
+			param.Value = 2;
+			update.Parameters.Add(param);
+			Assert.Equal(1, update.ExecuteNonQuery());
+			Assert.Equal("F", Scalar(db, "SELECT TESendStatus FROM TimeEntry WHERE TEID = 2"));
+
+			Assert.Equal("Ann | Ann", Scalar(db, "SELECT Name + ' | ' + Name AS Display FROM Customer ORDER BY Id;"));
+			Assert.Equal("Annb", Scalar(db, "SELECT Customer.Name + Memo FROM Customer, TimeEntry WHERE TEID = 2"));
+			Assert.Equal(15, Convert.ToInt32(Scalar(db, "SELECT OrderId + Amount FROM Orders WHERE OrderId = 10")));
+		}
+
+		[Fact]
 		public void SchemaLoadsKeysAndIndexesAndRenamesKeepThem()
 		{
 			SqlCeDatabase db = NewDatabase(NewFile());
