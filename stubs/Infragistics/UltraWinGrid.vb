@@ -116,7 +116,10 @@ Namespace Infragistics.Win.UltraWinGrid
             AddHandler m_Edit.KeyDown, Sub(sender As Object, e As KeyEventArgs) e.Handled = ProcessDropDownKey(e.KeyData)
             AddHandler m_Edit.KeyUp, Sub(sender As Object, e As KeyEventArgs) OnKeyUp(e)
             AddHandler m_Button.Paint, Sub(sender As Object, e As PaintEventArgs) ControlPaint.DrawComboButton(e.Graphics, m_Button.ClientRectangle, If(m_DropDown.Visible, ButtonState.Pushed, ButtonState.Normal))
-            AddHandler m_Button.MouseDown, Sub() ToggleDropDown()
+            AddHandler m_Button.MouseDown, Sub()
+                                                 m_Edit.Focus()
+                                                 ToggleDropDown()
+                                             End Sub
             AddHandler m_Grid.CellClick, Sub(sender As Object, e As DataGridViewCellEventArgs) If e.RowIndex >= 0 Then PickRow(e.RowIndex)
             AddHandler m_DropDown.Closed, Sub()
                                               m_ClosedAt = Date.Now
@@ -173,6 +176,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
+        ''' <summary>Opens or closes the list; a click on the button that just closed the list (a click outside it) does not reopen it.</summary>
         Private Sub ToggleDropDown()
             If m_DropDown.Visible Then
                 m_DropDown.CloseList()
@@ -181,7 +185,8 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
         End Sub
 
-        ''' <summary>Builds the grid from the layout, sizes it to its columns and shows it below the text box.</summary>
+        ''' <summary>Builds the grid from the layout, sizes it to its columns and shows it below the text box.
+        ''' The list is a picker: it is read-only whatever AllowUpdate and AllowDelete say.</summary>
         Private Sub ShowDropDown()
             Dim oTable As DataTable = TryCast(m_DataSource, DataTable)
             If oTable Is Nothing OrElse oTable.Columns.Count = 0 Then Return

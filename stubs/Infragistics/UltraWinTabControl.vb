@@ -189,19 +189,6 @@ Namespace Infragistics.Win.UltraWinTabControl
                 If oTab.HeaderBounds.Contains(e.Location) Then SelectedTab = oTab
             Next
         End Sub
-
-        ''' <summary>Alt and the underlined letter of a tab's text selects that tab.</summary>
-        Protected Overrides Function ProcessMnemonic(ByVal charCode As Char) As Boolean
-            If m_Style <> UltraTabControlStyle.Wizard AndAlso CanSelect Then
-                For Each oTab As UltraTab In Tabs
-                    If IsMnemonic(charCode, oTab.Text) Then
-                        SelectedTab = oTab
-                        Return True
-                    End If
-                Next
-            End If
-            Return MyBase.ProcessMnemonic(charCode)
-        End Function
     End Class
 
 End Namespace
