@@ -29,6 +29,7 @@ Namespace Global.BQUserManagment90
             Dim lbl_Pwd As New Label
             Text = "User Management"
             ClientSize = New Size(420, 330)
+            StartPosition = FormStartPosition.CenterParent
             lvwEmployees.SetBounds(10, 10, 400, 240)
             lvwEmployees.View = View.Details
             lvwEmployees.FullRowSelect = True
