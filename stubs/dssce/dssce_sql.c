@@ -4,7 +4,8 @@
  * services, over the SQLite databases of the device folder:
  *  - SQL CE syntax that the project's own code sends and SQLite reads otherwise is rewritten:
  *    UPDATE t SET t.col = ..., + between strings (string literals or text columns), and
- *    DROP INDEX "t"."i";
+ *    DROP INDEX "t"."i"; the character columns of CREATE TABLE get the RTRIM collation, since SQL CE
+ *    compares strings as if padded with blanks;
  *  - what SQLite has no statement for is emulated: IDENTITY(seed,incr) columns number new rows
  *    through a trigger and the table __dssce_identity; ALTER TABLE ... ADD/DROP CONSTRAINT
  *    rebuilds the table inside a savepoint;
@@ -282,6 +283,28 @@ char *sqlce_rewrite(sqlite3 *db, const char *sql)
 		if (stringish(db, &L, i - 1, tabs, ntabs) || stringish(db, &L, right, tabs, ntabs)) {
 			repl[i] = "||";
 			changed = 1;
+		}
+	}
+
+	/* SQL CE compares strings as if padded with blanks: character columns get SQLite's RTRIM collation */
+	if (is_kw(&L, 0, "CREATE") && is_kw(&L, 1, "TABLE")) {
+		int open = 2;
+		while (open < L.n && !is_p(&L, open, '(')) open++;
+		int close = match_paren(&L, open);
+		for (int i = open + 1, e; i < close; i = e + 1) {
+			int depth = 0, coll = 0;
+			for (e = i; e < close && !(depth == 0 && is_p(&L, e, ',')); e++) {
+				if (is_p(&L, e, '(')) depth++;
+				else if (is_p(&L, e, ')')) depth--;
+				else if (is_kw(&L, e, "COLLATE")) coll = 1;
+			}
+			char *ty = i + 1 < e && L.t[i + 1].type == T_WORD ? tok_name(&L, i + 1) : NULL;
+			if (!coll && e < L.n && is_name(&L, i) && !is_kw(&L, i, "CONSTRAINT") && !is_kw(&L, i, "PRIMARY") && !is_kw(&L, i, "UNIQUE")
+				&& !is_kw(&L, i, "FOREIGN") && !is_kw(&L, i, "CHECK") && ty && strcasestr(ty, "char")) {
+				repl[e] = e == close ? " COLLATE RTRIM)" : " COLLATE RTRIM,";
+				changed = 1;
+			}
+			free(ty);
 		}
 	}
 
