@@ -120,12 +120,18 @@ Public Class frmExpLog
         Dim oTable As DataTable
         oTable = gf_GetDataTable(strSQL)
         If oTable IsNot Nothing Then
-            cmb.DataSource = oTable
             cmb.ValueMember = ValMem
             cmb.DisplayMember = DispMem
+            cmb.DataSource = oTable
         End If
 
     End Sub
+    ' The lookups of this device screen read the device database (the desktop function of this name reads cnGlobal).
+    Private Function gf_ExecuteQueryScalar(ByVal pString As String) As String
+        gp_OpenConnectionCE(True)
+        Dim lcmd_Command As New SqlCeCommand(pString, m_cnGlobal)
+        Return lcmd_Command.ExecuteScalar() & ""
+    End Function
     Private Sub fp_InsertEL()
 
         Try
@@ -192,7 +198,7 @@ Public Class frmExpLog
             Ins.Parameters("p17").Size = 50
             Ins.Prepare()
 
-            Ins.Parameters("p1").Value = inewELID
+            Ins.Parameters("p1").Value = CInt(inewELID)
             Ins.Parameters("p2").Value = Me.txtEmpID.Text.Trim
             Ins.Parameters("p3").Value = Me.txtProject.Text.Trim
             Ins.Parameters("p4").Value = Me.txtExpense.Text.Trim

@@ -75,11 +75,18 @@ Partial Public Class frmTimeEntry
 
         ' A null table leaves the list as it was.
         If Not dtemp Is Nothing Then
-            objList.DataSource = dtemp.DefaultView
             objList.ValueMember = ValMem
             objList.DisplayMember = DispMem
+            objList.DataSource = dtemp.DefaultView
         End If
     End Sub 'fp_PopulateList
+
+    ' The lookups of this device screen read the device database (the desktop function of this name reads cnGlobal).
+    Private Function gf_ExecuteQueryScalar(ByVal pString As String) As String
+        gp_OpenConnectionCE(True)
+        Dim lcmd_Command As New SqlCeCommand(pString, m_cnGlobal)
+        Return lcmd_Command.ExecuteScalar() & ""
+    End Function
 
     Friend Sub fp_DisplayTEEntry()
         Dim cm As SqlCeCommand
@@ -316,7 +323,7 @@ Partial Public Class frmTimeEntry
             ' Types and sizes are fixed before Prepare; values are assigned after it.
             cm.Prepare()
 
-            cm.Parameters("p1").Value = ntTeid
+            cm.Parameters("p1").Value = CInt(ntTeid)
             cm.Parameters("p2").Value = txtEmpID.Text.Trim
             cm.Parameters("p3").Value = txtProject.Text.Trim
             cm.Parameters("p4").Value = txtActvity.Text.Trim
@@ -327,7 +334,7 @@ Partial Public Class frmTimeEntry
             cm.Parameters("p9").Value = txtAhrs.Text.Trim
             cm.Parameters("p10").Value = txtBHrs.Text.Trim
             ' update start time and end time
-            If cboStartTime.SelectedIndex <> 0 Or cboEndTime.SelectedIndex <> 0 Then
+            If cboStartTime.SelectedIndex > 0 Or cboEndTime.SelectedIndex > 0 Then
                 Dim intStartTime As Integer
                 Dim intStopTime As Integer
                 fp_GetTimeSlotValue(CDate((m_picker.Value.ToShortDateString & " " & cboStartTime.Text).ToString), CDate((m_picker.Value.ToShortDateString & " " & cboEndTime.Text).ToString), 0.25, intStartTime, intStopTime)
