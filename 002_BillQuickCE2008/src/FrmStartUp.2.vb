@@ -68,9 +68,9 @@ Partial Public Class FrmStartUp
                             gs_DataProvider = "SQL"
                             '----------------------------------------------
                             If ChkDetectDatabase.CheckState = CheckState.Checked Then
-                                cmbDatabase.Text = gf_GetRegSetting("CE08", "GENERAL", "SQLDB", "", False)
+                                cmbDatabase.Text = gf_GetRegSetting("CE08", "GENERAL", "DBPATH", "", False)
                                 txtServerName.Text = gf_GetRegSetting("CE08", "GENERAL", "SQLSERVER", "", False)
-                                txtUserID.Text = gf_GetRegSetting("CE08", "GENERAL", "saID", "", False)
+                                txtUserID.Text = gf_GetRegSetting("CE08", "GENERAL", "SaID", "", False)
                                 txtPassword.Text = gf_GetRegSetting("CE08", "GENERAL", "SaPWD", "", False)
                                 If cmbDatabase.Text = "" Then
                                     cmbDatabase.Text = gf_GetfromReg("Software\BRINOMEX\BQ90", "InitialCatalog", "")

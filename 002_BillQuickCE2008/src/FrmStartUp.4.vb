@@ -43,9 +43,9 @@ Partial Public Class FrmStartUp
         If dataChangecancel = False Then
             If chkSQLServer.Checked = True Then
                 gf_SaveRegSetting("CE08", "GENERAL", "SQLSERVER", txtServerName.Text)
-                gf_SaveRegSetting("CE08", "GENERAL", "SQLDB", cmbDatabase.Text)
+                gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", cmbDatabase.Text)
                 gf_SaveRegSetting("CE08", "GENERAL", "SaID", txtUserID.Text)
-                gf_SaveRegSetting("CE08", "GENERAL", "Sapwd", txtPassword.Text)
+                gf_SaveRegSetting("CE08", "GENERAL", "SaPWD", txtPassword.Text)
                 gf_SaveRegSetting("CE08", "GENERAL", "optSQLServerChecked", chkSQLServer.Checked)
             Else
                 gf_SaveRegSetting("CE08", "GENERAL", "SQLSERVER", "")

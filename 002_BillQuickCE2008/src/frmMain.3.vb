@@ -125,9 +125,9 @@ Partial Public Class frmMain
         If chkSQLServer.CheckState = System.Windows.Forms.CheckState.Checked Then
             cmbDatabase.Text = gf_GetRegSetting("CE08", "GENERAL", "DBPATH")
             txtServerName.Text = gf_GetRegSetting("CE08", "GENERAL", "SQLSERVER")
-            txtSaID.Text = gf_GetRegSetting("CE08", "GENERAL", "saID")
+            txtSaID.Text = gf_GetRegSetting("CE08", "GENERAL", "SaID")
             txtSaPwd.Text = gf_GetRegSetting("CE08", "GENERAL", "SaPWD")
-            chkUseWinAuth.Checked = gf_GetRegSetting("CE08", "GENERAL", "UseWinAuth", "0")
+            chkUseWinAuth.Checked = Val(gf_GetfromReg("Software\BRINOMEX\CE08", "UseWinAuth", "0"))
         Else
             txtDataPath.Text = gf_GetRegSetting("CE08", "GENERAL", "DBPATH")
             txtServerName.Text = ""
@@ -167,7 +167,7 @@ Partial Public Class frmMain
         cmbACto.Text = gf_GetRegSetting("CE08", "GENERAL", "cmbACTo")
         cmbACGPTo.Text = gf_GetRegSetting("CE08", "GENERAL", "cmbACGPTo")
 
-        sMsg = gf_GetRegSetting("CE08", "GENERAL", "exp", "0")
+        sMsg = gf_GetRegSetting("CE08", "GENERAL", "EXP", "0")
         Select Case sMsg
             Case "0"
                 optAllExp.Checked = True
@@ -263,7 +263,7 @@ Partial Public Class frmMain
                 gf_SaveRegSetting("CE08", "GENERAL", "SQLSERVER", txtServerName.Text)
                 gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", cmbDatabase.Text)
                 gf_SaveRegSetting("CE08", "GENERAL", "SaID", txtSaID.Text)
-                gf_SaveRegSetting("CE08", "GENERAL", "Sapwd", txtSaPwd.Text)
+                gf_SaveRegSetting("CE08", "GENERAL", "SaPWD", txtSaPwd.Text)
             Else
                 gf_SaveRegSetting("CE08", "GENERAL", "SQLSERVER", "")
                 gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", txtDataPath.Text)
