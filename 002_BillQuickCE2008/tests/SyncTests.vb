@@ -1,0 +1,211 @@
+' Jobs 19-21, the sync: the main window's Sync button (cmdSync_Click) on a device folder made through
+' 001 from stubs/dssce/device-schema.sql and a desktop database made from stubs/OleDb/desktop-schema.sql.
+' The licence checks stay in force, so each sync starts behind them: the window is set up as its
+' Verify button leaves it after the licence check (the user checked, the time increment read), and
+' the program's pipe is one opened without a licence.
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports BillQuickCE2008
+Imports Dallerex.DesktopSqlCe
+Imports Mono.Data.Sqlite
+
+<Collection("frmMain")>
+Public Class SyncTests
+    Implements IDisposable
+
+    Private ReadOnly ms_Dir As String = Path.Combine(Path.GetTempPath(), "sync-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly ms_Desktop As String = Path.Combine(ms_Dir, "BillQuick.mdb")
+    Private ReadOnly ms_Device As String = Path.Combine(ms_Dir, "device", "My Documents", "BQCEDB9.sdf")
+
+    ' A company with two users (EMP1 with the password "pw"), projects that the rules accept (P1,
+    ' P3 with fee schedules) and reject (P2 completed, P4 over its contract limit), taxed activities
+    ' and expenses, and groups for the Filters tab.
+    Private Const DESKTOP_ROWS As String =
+        "INSERT INTO WebUsers VALUES ('EMP1', 'ENT');" &
+        "INSERT INTO Employee (EmployeeID, EmpFName, EmpMI, EmpLName, IsSub, Status, EmpBillRate, EmpCostRate, OverHeadFactor) VALUES" &
+        " ('EMP1', 'Ann', 'B', 'Cole', 0, 'Active', 100, 40, 1.5), ('EMP2', 'Bob', '', 'Dunn', 1, NULL, 90, 35, 1)," &
+        " ('EMP3', 'Cy', '', 'Eads', 0, 'Inactive', 80, 30, 1);" &
+        "INSERT INTO EmployeeGroup VALUES ('EG1', 'Field'); INSERT INTO EmployeeGroupDetail VALUES ('EG1', 'EMP2');" &
+        "INSERT INTO Project (ProjectID, ProjectName, ProjectStatus, EmployeeID, StopatLimit, ProjectConAmt," &
+        " Calc_TotalLaborBillAmtWOExtra, Calc_TotNonReimbExpCost, FSID, FSExpID) VALUES" &
+        " ('P1', 'Bridge', 'Active', 'EMP1', 0, 0, 0, 0, NULL, NULL), ('P2', 'Tower', 'Completed', 'EMP1', 0, 0, 0, 0, NULL, NULL)," &
+        " ('P3', 'Road', 'Active', 'EMP1', 0, 0, 0, 0, 'FS1', 'FSE1'), ('P4', 'Dam', 'Active', 'EMP2', 1, 1000, 900, 200, NULL, NULL);" &
+        "INSERT INTO ProjectGroup VALUES ('PG1', 'Roads'); INSERT INTO ProjectGroupDetail VALUES ('PG1', 'P3');" &
+        "INSERT INTO Activity (ActivityID, ActivityDescription, ActivityBillable, AC_MinHours, isInActive, Tax1_Rate) VALUES" &
+        " ('A1', 'Survey', 1, 1, 0, 5), ('A2', 'Drafting', 0, 0.5, 0, 0), ('A3', 'Old', 1, 0, 1, 0);" &
+        "INSERT INTO ActivityGroup VALUES ('AG1', 'Office'); INSERT INTO ActivityGroupDetail VALUES ('AG1', 'A2');" &
+        "INSERT INTO FeeScheduleDetail (FSID, ActivityID, EmployeeID, FSBillRate, FSCostRate) VALUES ('FS1', 'A2', 'EMP1', 150, 60);" &
+        "INSERT INTO Expense (ExpID, ExpDescription, ExpBillable, ExpCost, isInActive, Tax1_Rate, ExpMarkup, IsProduct) VALUES" &
+        " ('X1', 'Mileage', 1, 0.5, 0, 10, 10, 0), ('X2', 'Meals', 0, 25, 0, 0, 0, 1);" &
+        "INSERT INTO ExpenseGroup VALUES ('XG1', 'Travel'); INSERT INTO ExpenseGroupDetail VALUES ('XG1', 'X2');" &
+        "INSERT INTO FeeScheduleDetailExp (FSExpID, ExpID, EmployeeID, ExpCost, FSExpMarkup) VALUES ('FSE1', 'X2', 'EMP1', 30, 20);"
+
+    Public Sub New()
+        Directory.CreateDirectory(ms_Dir)
+        Environment.SetEnvironmentVariable("DSSCE_DEVICE_DIR", Path.Combine(ms_Dir, "device"))
+        gp_Desktop(File.ReadAllText(gf_Stub("OleDb/desktop-schema.sql")) & DESKTOP_ROWS)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SqliteConnection.ClearAllPools()
+        Directory.Delete(ms_Dir, True)
+    End Sub
+
+    ''' <summary>A file under stubs/, found from the test assembly's folder upwards.</summary>
+    Private Shared Function gf_Stub(ByVal ps_Name As String) As String
+        Dim ls_Dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(ls_Dir, "stubs"))
+            ls_Dir = Path.GetDirectoryName(ls_Dir.TrimEnd("/"c))
+        Loop
+        Return Path.Combine(ls_Dir, "stubs", ps_Name)
+    End Function
+
+    ''' <summary>Creates the device database \My Documents\BQCEDB9.sdf in $DSSCE_DEVICE_DIR through
+    ''' 001: SqlCeDatabase.Create, then each statement of device-schema.sql and of ps_Rows.</summary>
+    Public Shared Sub gp_CreateDevice(ByVal ps_Rows As String)
+        Using l_Pipe As New Pipe()
+            l_Pipe.OpenRAPI()
+            Dim l_Db As New SqlCeDatabase(l_Pipe, "\My Documents\BQCEDB9.sdf")
+            Assert.True(l_Db.Create(False), "device database not created")
+            Dim l_Cn As New SqlCeConnection(l_Db)
+            For Each ls_Sql As String In (File.ReadAllText(gf_Stub("dssce/device-schema.sql")) & ps_Rows).Split(";"c)
+                If ls_Sql.Trim() <> "" Then
+                    Using l_Cmd As New SqlCeCommand(ls_Sql, l_Cn)
+                        l_Cmd.ExecuteNonQuery()
+                    End Using
+                End If
+            Next
+            l_Db.Close()
+        End Using
+    End Sub
+
+    Private Sub gp_Desktop(ByVal ps_Sql As String)
+        Using l_Cn As New SqliteConnection("Data Source=" & ms_Desktop)
+            l_Cn.Open()
+            Using l_Cmd As New SqliteCommand(ps_Sql, l_Cn)
+                l_Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>The rows of a query on a SQLite file (the desktop database or the device's), each
+    ''' row as its values joined by "|", the rows by " / ".</summary>
+    Private Shared Function gf_Rows(ByVal ps_File As String, ByVal ps_Sql As String) As String
+        Dim l_Rows As New List(Of String)
+        Using l_Cn As New SqliteConnection("Data Source=" & ps_File)
+            l_Cn.Open()
+            Using l_Cmd As New SqliteCommand(ps_Sql, l_Cn)
+                Using l_Reader As SqliteDataReader = l_Cmd.ExecuteReader()
+                    While l_Reader.Read()
+                        Dim lo_Values(l_Reader.FieldCount - 1) As Object
+                        l_Reader.GetValues(lo_Values)
+                        l_Rows.Add(String.Join("|", lo_Values.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture))))
+                    End While
+                End Using
+            End Using
+        End Using
+        Return String.Join(" / ", l_Rows)
+    End Function
+
+    ''' <summary>Shows the main window on a thread of its own, sets it up as its Verify button leaves
+    ''' it behind the licence check, hands the program a pipe without licence (or the licensed one
+    ''' its Load made), lets p_Setup tick the boxes and clicks Sync. Message boxes are answered
+    ''' (closed) and returned as "caption: text".</summary>
+    Private Function fp_Sync(ByVal p_Setup As Action(Of frmMain), Optional ByVal pb_Security As Boolean = True,
+                             Optional ByVal pb_Licensed As Boolean = False) As List(Of String)
+        Dim ls_Boxes As New List(Of String)
+        Dim lo_Error As Exception = Nothing
+        gp_Desktop("DELETE FROM SecurityTable; INSERT INTO SecurityTable VALUES ('SUPERVISOR', 0, '" & gf_crypt("E", "BRINOMEX", "sup") & "|" & If(pb_Security, "1", "0") & "')," &
+                   " ('EMP1', 0, '" & gf_crypt("E", "BRINOMEX", "pw") & "|1');")
+        Dim lth_Window As New Thread(
+            Sub()
+                Dim ltmr_User As New System.Windows.Forms.Timer With {.Interval = 200}
+                AddHandler ltmr_User.Tick,
+                    Sub()
+                        For Each lfrm_Open As Form In Application.OpenForms.Cast(Of Form).ToList()
+                            If TypeOf lfrm_Open Is frmMain OrElse Not lfrm_Open.Visible Then Continue For
+                            Dim lfi_Text As FieldInfo = lfrm_Open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                            ls_Boxes.Add(lfrm_Open.Text & ": " & If(lfi_Text IsNot Nothing, lfi_Text.GetValue(lfrm_Open), ""))
+                            lfrm_Open.Close()
+                        Next
+                    End Sub
+                ltmr_User.Start()
+                Try
+                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "Load_Wizard", "1")
+                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
+                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "CHKSQLSERVER", "0")
+                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "LASTSYNC_DB", "")
+                    m_cnGlobal = Nothing
+                    objMain = New frmMain()
+                    objMain.Show()
+                    ' what the Verify button does on both sides of the licence check
+                    objMain.txtDataPath.Text = ms_Desktop
+                    mblGProc.gs_ConnectString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ms_Desktop
+                    gp_cnGlobal(False)
+                    objMain.txtUserID.Text = "EMP1"
+                    objMain.txtPwd.Text = "pw"
+                    For Each ls_Method As String In {"fp_CheckUser", "fp_TimeIncr"}
+                        Dim l_Method As MethodInfo = GetType(frmMain).GetMethod(ls_Method, BindingFlags.NonPublic Or BindingFlags.Instance)
+                        l_Method.Invoke(objMain, If(l_Method.GetParameters().Length = 0, Nothing, New Object() {"EMP1", "pw"}))
+                    Next
+                    objMain.cmdSync.Enabled = True
+                    If Not pb_Licensed Then m_pipe = New Pipe()
+                    p_Setup(objMain)
+                    objMain.cmdSync.PerformClick()
+                    objMain.Close()
+                    ' closing saved this desktop database as the one to verify on the next start
+                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
+                Catch ex As Exception
+                    lo_Error = ex
+                End Try
+                ltmr_User.Stop()
+            End Sub)
+        lth_Window.SetApartmentState(ApartmentState.STA)
+        lth_Window.Start()
+        Assert.True(lth_Window.Join(60000), "the sync did not end")
+        If lo_Error IsNot Nothing Then Throw New Exception("sync", lo_Error)
+        Return ls_Boxes
+    End Function
+
+    Private Shared Sub gp_Steps(ByVal pfrm As frmMain, ByVal pb_TE As Boolean, ByVal pb_EE As Boolean, ByVal pb_P2D As Boolean)
+        pfrm.chkSyncTEFromD2PC.Checked = pb_TE
+        pfrm.chkSyncEEFromD2PC.Checked = pb_EE
+        pfrm.chkSyncP2D.Checked = pb_P2D
+    End Sub
+
+    <Fact>
+    Public Sub TimeEntriesComeToThePCThroughTheRules()
+        gp_CreateDevice(
+            "INSERT INTO TimeEntry (TEID, EmployeeID, ProjectID, ActivityID, TEDescription, ProjectName, TEBillRate, TECostRate, aHours, TEHours," &
+            " StartTime, StopTime, TESendStatus, TEPosted, TEBillable, TEXtraWork, IsSub, TEOT, TEMemo, TEDate) VALUES" &
+            " (1, 'EMP1', 'P1', 'A1', 'Survey east', 'Bridge', '100', '40', '7.1', '7.1', 480, 906, NULL, 0, 1, 0, 0, 0, 'Site visit', '12/14/2026')," &
+            " (2, 'EMP1', 'P2', 'A1', 'Late', 'Tower', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/14/2026')," &
+            " (3, 'EMP1', 'P3', 'A2', 'Plans', 'Road', '100', '40', '2', '2', NULL, NULL, '0', 0, 1, 0, 0, 0, '', '12/15/2026')," &
+            " (4, 'EMP1', 'P4', 'A1', 'Over', 'Dam', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
+            " (5, 'EMP1', 'P1', 'ZZ', 'Unknown', 'Bridge', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
+            " (6, 'EMP2', 'P1', 'A1', 'Not mine', 'Bridge', '90', '35', '1', '1', NULL, NULL, NULL, 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
+            " (7, 'EMP1', 'P1', 'A1', 'Sent', 'Bridge', '100', '40', '3', '3', NULL, NULL, '1', 0, 1, 0, 0, 0, NULL, '12/13/2026');")
+
+        Dim ls_Boxes As List(Of String) = fp_Sync(
+            Sub(f)
+                gp_Steps(f, True, False, False)
+                f.chkValidateTE.Checked = True
+                f.chkUseRules.Checked = True
+                f.chkDeleteTE.Checked = True
+                f.chkFlagTE.Checked = True
+                f.cmbFlagNum.Text = "2"
+            End Sub)
+
+        Assert.Empty(ls_Boxes)
+        ' 1: hours rounded up to the quarter, taxed by its activity; 3: rates from the fee schedule
+        Assert.Equal("EMP1|P1|A1|Survey east|12/14/2026 00:00:00|True|7.25|7.25|40|100|Site visit|True|5|True|False|True|480|906 / " &
+                     "EMP1|P3|A2|Plans|12/15/2026 00:00:00|True|2|2|60|150||False|0|False|False|True||",
+                     gf_Rows(ms_Desktop, "SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
+                             " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime FROM TimeEntry ORDER BY ProjectID"))
+        Assert.Equal("2", gf_Rows(ms_Desktop, "SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
+        ' rejected by the rules (2 completed, 4 over its limit) and the check (5); 6 is another user's
+        Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows(ms_Device, "SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID"))
+    End Sub
+
+End Class
