@@ -17,7 +17,7 @@ NATIVE_TO = 002_BillQuickCE2008/src/bin/Debug/net48 002_BillQuickCE2008/tests/bi
 build: $(DSSCE) $(NATIVE)
 	$(DOTNET) 001_Dallerex/tests/Dallerex.Tests.csproj
 	$(DOTNET) 002_BillQuickCE2008/tests/BillQuickCE2008.Tests.vbproj
-	for d in $(DSSCE_TO); do if [ -d $$d ]; then cp $(DSSCE) $$d/; fi; done
+	for d in $(DSSCE_TO); do if [ -d $$d ]; then cp --remove-destination $(DSSCE) $$d/; fi; done
 	for d in $(NATIVE_TO); do cp $(NATIVE) $$d/; done
 
 test: build

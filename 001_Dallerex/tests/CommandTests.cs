@@ -138,6 +138,46 @@ namespace Dallerex.Tests
 		}
 
 		[Fact]
+		public void SchemaTableNamesBaseColumnsAndExpressions()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE S (Id int NOT NULL PRIMARY KEY, Name nvarchar(30))");
+			SqlCeDataReader reader = new SqlCeCommand("SELECT Id, Name, Id + 1 AS Next FROM S", conn).ExecuteReader();
+			DataTable schema = reader.GetSchemaTable();
+			reader.Close();
+			Assert.Equal(3, schema.Rows.Count);
+			Assert.Equal("Name", schema.Rows[1]["ColumnName"]);
+			Assert.Equal(30, schema.Rows[1]["ColumnSize"]);
+			Assert.Equal("S", schema.Rows[1]["BaseTableName"]);
+			Assert.Equal(true, schema.Rows[0]["IsKey"]);
+			Assert.Equal("", schema.Rows[2]["BaseTableName"]);
+		}
+
+		[Fact]
+		public void AdapterFillsAndUpdatesThroughTheCommandBuilder()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE A (Id int NOT NULL PRIMARY KEY, Name nvarchar(20) NOT NULL, Amount money NOT NULL)");
+			new SqlCeCommand("INSERT INTO A VALUES (1, 'one', 1.5)", conn).ExecuteNonQuery();
+			new SqlCeCommand("INSERT INTO A VALUES (2, 'two', 2.5)", conn).ExecuteNonQuery();
+
+			SqlCeDataAdapter adapter = new SqlCeDataAdapter("SELECT Id, Name, Amount FROM A", conn);
+			SqlCeCommandBuilder builder = new SqlCeCommandBuilder(adapter);
+			DataSet ds = new DataSet();
+			adapter.Fill(ds, "A");
+			DataTable t = ds.Tables["A"];
+			Assert.Equal(2, t.Rows.Count);
+			Assert.Equal("two", t.Rows[1]["Name"]);
+
+			t.Rows[0]["Name"] = "uno";
+			t.Rows[1].Delete();
+			t.Rows.Add(3, "three", 3.25m);
+			adapter.Update(ds, "A");
+
+			Assert.Equal("uno", new SqlCeCommand("SELECT Name FROM A WHERE Id = 1", conn).ExecuteScalar());
+			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM A", conn).ExecuteScalar());
+			Assert.Equal(3.25, new SqlCeCommand("SELECT Amount FROM A WHERE Id = 3", conn).ExecuteScalar());
+		}
+
+		[Fact]
 		public void RolledBackTransactionLeavesNoRows()
 		{
 			SqlCeConnection conn = NewDatabase("CREATE TABLE X (Id int)");

@@ -208,10 +208,10 @@ int SqlCeDbIsOpen(void *h) { return dssce_db_sqlite(h) != NULL; }
 
 int SqlCeDbGetVersion(void *h)
 {
-	sqlite3 *s = dssce_db_sqlite(h);
 	sqlite3_stmt *st;
 	int v = DB_VERSION;
 	dssce_lock();
+	sqlite3 *s = dssce_db_sqlite(h);
 	if (s && sqlite3_prepare_v2(s, "PRAGMA user_version", -1, &st, NULL) == SQLITE_OK) {
 		if (sqlite3_step(st) == SQLITE_ROW && sqlite3_column_int(st, 0) > 0) v = sqlite3_column_int(st, 0);
 		sqlite3_finalize(st);
@@ -354,7 +354,7 @@ static void numeric_to_text(const unsigned char *in, char *out)
 {
 	unsigned __int128 m;
 	char dig[64];
-	int n = 0, scale = in[1];
+	int n = 0, scale = in[1] > 38 ? 38 : in[1];
 	memcpy(&m, in + 3, 16);
 	do { dig[n++] = '0' + (int)(m % 10); m /= 10; } while (m || n <= scale);
 	char *q = out;
@@ -1487,7 +1487,14 @@ static BOOL rs_move(void *ph, void *h, int i, int rel)
 }
 
 BOOL MoveFirst(void *ph, void *h) { return rs_move(ph, h, 0, 0); }
-BOOL MoveLast(void *ph, void *h) { Rowset *r = rs_get(h); return rs_move(ph, h, r ? r->nrows - 1 : -1, 0); }
+BOOL MoveLast(void *ph, void *h)
+{
+	dssce_lock();
+	Rowset *r = rs_get(h);
+	BOOL ok = rs_move(ph, h, r ? r->nrows - 1 : -1, 0);
+	dssce_unlock();
+	return ok;
+}
 BOOL MoveNext(void *ph, void *h) { return rs_move(ph, h, 1, 1); }
 BOOL MovePrev(void *ph, void *h) { return rs_move(ph, h, -1, 1); }
 BOOL MoveRel(void *ph, void *h, int off) { return rs_move(ph, h, off, 1); }
@@ -1631,9 +1638,12 @@ int dssce_db_write(Pipe *p, int code)
 #define DB_E_BADBOOKMARK    ((int)0x80040E0E)
 enum { DBSEEK_FIRSTEQ = 1, DBSEEK_LASTEQ = 2, DBSEEK_AFTEREQ = 4, DBSEEK_AFTER = 8, DBSEEK_BEFOREEQ = 0x10, DBSEEK_BEFORE = 0x20 };
 
+/* the SQLite connection of a rowset's database, NULL once that is closed or deleted */
+static sqlite3 *rs_sqlite(Rowset *r) { return db_of(r->db) ? r->db->db : NULL; }
+
 static void tbl_reload(Rowset *r)
 {
-	sqlite3 *db = r->db ? r->db->db : NULL;
+	sqlite3 *db = rs_sqlite(r);
 	sqlite3_stmt *st;
 	Buf q = { 0 };
 	char *part;
@@ -1695,9 +1705,8 @@ void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err
 	Db *d = p ? db_of(dssce_pipe_curdb(p)) : NULL;
 	if (!p || !dssce_pipe_is_open(p)) { if (err) *err = E_FAIL; goto out; }
 	if (!d || !d->db) { fail(p, E_FAIL, "The database is not open."); if (err) *err = E_FAIL; goto out; }
-	Col cols[1025];
+	Col *cols = calloc(1025, sizeof(Col));
 	int nc = 1, npk = 0, pkcol[1024];
-	memset(cols, 0, sizeof cols);
 	q = sqlite3_mprintf("PRAGMA table_info(\"%w\")", t ? t : "");
 	if (sqlite3_prepare_v2(d->db, q, -1, &st, NULL) == SQLITE_OK) {
 		while (sqlite3_step(st) == SQLITE_ROW && nc < 1025) {
@@ -1715,6 +1724,7 @@ void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err
 	if (nc == 1) {
 		fail(p, DB_E_NOTABLE, "The specified table does not exist. [ %s ]", t ? t : "");
 		if (err) *err = DB_E_NOTABLE;
+		free(cols);
 		goto out;
 	}
 	/* the index's key columns (an index of the table, or the primary key by its PK name) */
@@ -1736,11 +1746,13 @@ void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err
 			fail(p, DB_E_NOINDEX, "The specified index does not exist. [ %s ]", ix);
 			if (err) *err = DB_E_NOINDEX;
 			for (int i = 1; i < nc; i++) { free(cols[i].btable); free(cols[i].bcol); }
+			free(cols);
 			goto out;
 		}
 	}
 	r = rs_new(p, d, nc);
 	memcpy(r->cols, cols, nc * sizeof(Col));
+	free(cols);
 	r->cols[0].type = DBTYPE_I4;
 	r->cols[0].size = 4;
 	r->cols[0].prec = 10;
@@ -1822,7 +1834,7 @@ int RowsetCopyColumnI(void *src, int sord, void *tgt, int tord)
 /* run an INSERT (rowid < 0) or an UPDATE of the row with that rowid from the write buffer */
 static int tbl_write(Rowset *r, sqlite3_int64 rowid)
 {
-	sqlite3 *db = r->db && r->db->db ? r->db->db : NULL;
+	sqlite3 *db = rs_sqlite(r);
 	sqlite3_stmt *st;
 	Buf q = { 0 }, v = { 0 };
 	char *part;
@@ -1919,12 +1931,13 @@ BOOL TableDelete(void *ph, void *h)
 {
 	dssce_lock();
 	Rowset *r = dssce_pipe(ph) ? tbl_of(h) : NULL;
-	int ok = r && tbl_current(r);
+	int ok = r && tbl_current(r) && rs_sqlite(r);
 	if (ok) {
+		sqlite3 *db = rs_sqlite(r);
 		char *q = sqlite3_mprintf("DELETE FROM \"%w\" WHERE rowid = %lld", r->table, (long long)r->cur_rowid);
-		ok = sqlite3_exec(r->db->db, q, NULL, NULL, NULL) == SQLITE_OK;
+		ok = sqlite3_exec(db, q, NULL, NULL, NULL) == SQLITE_OK;
 		sqlite3_free(q);
-		if (!ok) fail(r->pipe, hr_of(sqlite3_errcode(r->db->db)), "%s", sqlite3_errmsg(r->db->db));
+		if (!ok) fail(r->pipe, hr_of(sqlite3_errcode(db)), "%s", sqlite3_errmsg(db));
 		else {
 			r->cur_rowid = -1;
 			for (int i = 0; i < g_nrowsets; i++)
@@ -1994,7 +2007,8 @@ int Seek(void *ph, void *h, uint32_t opts)
 	int found = 0;
 	dssce_lock();
 	Rowset *r = dssce_pipe(ph) ? rs_get(h) : NULL;
-	if (r && r->table && r->nkeys > 0 && r->db && r->db->db) {
+	sqlite3 *db = r ? rs_sqlite(r) : NULL;
+	if (r && r->table && r->nkeys > 0 && db) {
 		Buf q = { 0 };
 		char *part = sqlite3_mprintf("SELECT rowid FROM \"%w\" WHERE ", r->table);
 		int last = opts & (DBSEEK_LASTEQ | DBSEEK_BEFOREEQ | DBSEEK_BEFORE);
@@ -2034,14 +2048,14 @@ int Seek(void *ph, void *h, uint32_t opts)
 		sqlite3_free(part);
 		free(ob.d);
 		sqlite3_stmt *st;
-		if (sqlite3_prepare_v2(r->db->db, (char *)q.d, -1, &st, NULL) == SQLITE_OK) {
+		if (sqlite3_prepare_v2(db, (char *)q.d, -1, &st, NULL) == SQLITE_OK) {
 			for (int k = 0; k < r->nkeys; k++) bind_ole(st, k + 1, r->idx[k].type, r->keys[k].d, r->keys[k].len, r->keys[k].null);
 			if (sqlite3_step(st) == SQLITE_ROW) {
 				r->cur_rowid = sqlite3_column_int64(st, 0);
 				found = 1;
 			}
 			sqlite3_finalize(st);
-		} else fail(r->pipe, E_FAIL, "%s", sqlite3_errmsg(r->db->db));
+		} else fail(r->pipe, E_FAIL, "%s", sqlite3_errmsg(db));
 		free(q.d);
 		if (!found) r->cur_rowid = -1;
 		tbl_reload(r);
