@@ -116,6 +116,34 @@ namespace Dallerex.Tests
 			Assert.Equal("one", new SqlCeCommand("SELECT Name FROM P", new SqlCeConnection(db)).ExecuteScalar());
 		}
 
+		[Fact]
+		public void TableAdapterWritesThroughAndReadsBackTheDeviceValues()
+		{
+			SqlCeDatabase db = NewDatabase("CREATE TABLE Item (Id int NOT NULL PRIMARY KEY, Name nvarchar(20), Status nchar(1) DEFAULT 'N')",
+				"INSERT INTO Item (Id, Name) VALUES (1, 'first')");
+			SqlCeTableAdapter adapter = new SqlCeTableAdapter(db, "Item");
+			adapter.UpdateMode = SqlCeTableAdapterUpdateMode.WriteThrough;
+			System.Data.DataTable t = new System.Data.DataTable("Item");
+			adapter.Fill(t);
+			Assert.Equal(1, t.Rows.Count);
+			Assert.Equal("N", t.Rows[0]["Status"]);
+
+			System.Data.DataRow added = t.NewRow();
+			added["Id"] = 2;
+			added["Name"] = "second";
+			t.Rows.Add(added);
+			t.Rows[0]["Name"] = "one";
+			adapter.Update(t);
+			Assert.Equal("N", added["Status"]);
+			Assert.NotEqual(DBNull.Value, added["*"]);
+
+			added.Delete();
+			adapter.Update(t);
+			SqlCeConnection conn = new SqlCeConnection(db);
+			Assert.Equal(1, new SqlCeCommand("SELECT COUNT(*) FROM Item", conn).ExecuteScalar());
+			Assert.Equal("one", new SqlCeCommand("SELECT Name FROM Item WHERE Id = 1", conn).ExecuteScalar());
+		}
+
 		[Theory]
 		[InlineData(SqlCeReportError.Sync)]
 		[InlineData(SqlCeReportError.Defer)]

@@ -1756,7 +1756,8 @@ void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err
 	r->cols[0].type = DBTYPE_I4;
 	r->cols[0].size = 4;
 	r->cols[0].prec = 10;
-	r->cols[0].flags = 0x1 | COLFLAG_FIXED;          /* DBCOLUMNFLAGS_ISBOOKMARK */
+	/* DBCOLUMNFLAGS_ISBOOKMARK; nullable, since a row added to a filled DataTable has none yet */
+	r->cols[0].flags = 0x1 | COLFLAG_FIXED | COLFLAG_NULLABLE | COLFLAG_MAYBENULL;
 	r->bookmark = 1;
 	r->nType = RS_TABLE;
 	r->iIndex = 0;
