@@ -446,7 +446,7 @@ gTETaxes:
                 Else
                     Application.DoEvents()
                     If Not fiUDRIUrTEs And gs_SecurityOn = "Y" Then
-                        options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE (TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F') AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F'));"
                     End If
@@ -820,7 +820,7 @@ gETaxes:
                     Application.DoEvents()
 
                     If Not fiUDRIUrEEs And gs_SecurityOn = "Y" Then
-                        options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE (ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F') AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F'));"
                     End If

@@ -16,7 +16,6 @@ Public Class SyncTests
 
     Private ReadOnly ms_Dir As String = Path.Combine(Path.GetTempPath(), "sync-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly ms_Desktop As String = Path.Combine(ms_Dir, "BillQuick.mdb")
-    Private ReadOnly ms_Device As String = Path.Combine(ms_Dir, "device", "My Documents", "BQCEDB9.sdf")
 
     ' A company with two users (EMP1 with the password "pw"), projects that the rules accept (P1,
     ' P3 with fee schedules) and reject (P2 completed, P4 over its contract limit), taxed activities
@@ -89,31 +88,34 @@ Public Class SyncTests
         End Using
     End Sub
 
-    ''' <summary>The rows of a query on a SQLite file (the desktop database or the device's), each
-    ''' row as its values joined by "|", the rows by " / ".</summary>
-    Private Shared Function gf_Rows(ByVal ps_File As String, ByVal ps_Sql As String) As String
-        Dim l_Rows As New List(Of String)
-        Using l_Cn As New SqliteConnection("Data Source=" & ps_File)
-            l_Cn.Open()
-            Using l_Cmd As New SqliteCommand(ps_Sql, l_Cn)
-                Using l_Reader As SqliteDataReader = l_Cmd.ExecuteReader()
-                    While l_Reader.Read()
-                        Dim lo_Values(l_Reader.FieldCount - 1) As Object
-                        l_Reader.GetValues(lo_Values)
-                        l_Rows.Add(String.Join("|", lo_Values.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture))))
-                    End While
-                End Using
+    ''' <summary>The rows of a query on the desktop database (or, with pb_Device, on the device
+    ''' database through 001), each row as its values joined by "|", the rows by " / ".</summary>
+    Private Function gf_Rows(ByVal ps_Sql As String, Optional ByVal pb_Device As Boolean = False) As String
+        Dim l_Table As New DataTable
+        If pb_Device Then
+            Using l_Pipe As New Pipe()
+                l_Pipe.OpenRAPI()
+                Dim l_Db As New SqlCeDatabase(l_Pipe, "\My Documents\BQCEDB9.sdf")
+                Assert.True(l_Db.Open())
+                Call New SqlCeDataAdapter(ps_Sql, New SqlCeConnection(l_Db)).Fill(l_Table)
+                l_Db.Close()
             End Using
-        End Using
-        Return String.Join(" / ", l_Rows)
+        Else
+            Using l_Cn As New SqliteConnection("Data Source=" & ms_Desktop)
+                Call New SqliteDataAdapter(ps_Sql, l_Cn).Fill(l_Table)
+            End Using
+        End If
+        Return String.Join(" / ", l_Table.Rows.Cast(Of DataRow).Select(
+            Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))))
     End Function
 
     ''' <summary>Shows the main window on a thread of its own, sets it up as its Verify button leaves
     ''' it behind the licence check, hands the program a pipe without licence (or the licensed one
-    ''' its Load made), lets p_Setup tick the boxes and clicks Sync. Message boxes are answered
+    ''' its Load made), lets p_Setup tick the boxes and clicks Sync (then, given p_Again, runs it and
+    ''' clicks once more in the same window). Message boxes are answered
     ''' (closed) and returned as "caption: text".</summary>
     Private Function fp_Sync(ByVal p_Setup As Action(Of frmMain), Optional ByVal pb_Security As Boolean = True,
-                             Optional ByVal pb_Licensed As Boolean = False) As List(Of String)
+                             Optional ByVal pb_Licensed As Boolean = False, Optional ByVal p_Again As Action(Of frmMain) = Nothing) As List(Of String)
         Dim ls_Boxes As New List(Of String)
         Dim lo_Error As Exception = Nothing
         gp_Desktop("DELETE FROM SecurityTable; INSERT INTO SecurityTable VALUES ('SUPERVISOR', 0, '" & gf_crypt("E", "BRINOMEX", "sup") & "|" & If(pb_Security, "1", "0") & "')," &
@@ -153,6 +155,10 @@ Public Class SyncTests
                     If Not pb_Licensed Then m_pipe = New Pipe()
                     p_Setup(objMain)
                     objMain.cmdSync.PerformClick()
+                    If p_Again IsNot Nothing Then
+                        p_Again(objMain)
+                        objMain.cmdSync.PerformClick()
+                    End If
                     objMain.Close()
                     ' closing saved this desktop database as the one to verify on the next start
                     Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
@@ -201,11 +207,120 @@ Public Class SyncTests
         ' 1: hours rounded up to the quarter, taxed by its activity; 3: rates from the fee schedule
         Assert.Equal("EMP1|P1|A1|Survey east|12/14/2026 00:00:00|True|7.25|7.25|40|100|Site visit|True|5|True|False|True|480|906 / " &
                      "EMP1|P3|A2|Plans|12/15/2026 00:00:00|True|2|2|60|150||False|0|False|False|True||",
-                     gf_Rows(ms_Desktop, "SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
+                     gf_Rows("SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
                              " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime FROM TimeEntry ORDER BY ProjectID"))
-        Assert.Equal("2", gf_Rows(ms_Desktop, "SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
+        Assert.Equal("2", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
         ' rejected by the rules (2 completed, 4 over its limit) and the check (5); 6 is another user's
-        Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows(ms_Device, "SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID"))
+        Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID", True))
+    End Sub
+
+    <Fact>
+    Public Sub ExpenseEntriesComeToThePCPricedByTheRules()
+        gp_CreateDevice(
+            "INSERT INTO ExpenseLog (ELID, EmployeeID, ProjectID, ExpID, ELDescription, ProjectName, ELCost, ELChgAmt, ELUnits, Reimbursable," &
+            " ELSendStatus, ELPosted, ELBillable, IsSub, ELpaid, ELMemo, ELDate) VALUES" &
+            " (1, 'EMP1', 'P1', 'X1', 'Miles', 'Bridge', '20', '20', '3', 1, NULL, 0, 1, 0, 0, 'Trip', '12/14/2026')," &
+            " (2, 'EMP1', 'P2', 'X1', 'Late', 'Tower', '20', '20', '1', 1, '0', 0, 1, 0, 0, NULL, '12/14/2026')," &
+            " (3, 'EMP1', 'P3', 'X2', 'Meals', 'Road', '25', '50', '2', 0, '0', 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+
+        Dim ls_Boxes As List(Of String) = fp_Sync(
+            Sub(f)
+                gp_Steps(f, False, True, False)
+                f.chkValidateTE.Checked = False
+                f.chkUseRules.Checked = True
+                f.chkDeleteEXp.Checked = False
+            End Sub)
+
+        Assert.Empty(ls_Boxes)
+        ' 1: cost x units, marked up 10% and taxed 10% by the expense; 3: cost and markup from the
+        ' project's expense fee schedule
+        Assert.Equal("EMP1|P1|X1|Miles|12/14/2026 00:00:00|True|20|72.6|3|Trip|True|True|10|10|True|False / " &
+                     "EMP1|P3|X2|Meals|12/15/2026 00:00:00|True|30|72|2||False|False|0|20|False|True",
+                     gf_Rows("SELECT EmployeeID, ProjectID, ExpID, ELDescription, ELDate, ELBillable, ELcost, ELChgAmt, ELUnits," &
+                             " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID"))
+        ' sent ones marked '1', the rejected one (2, completed project) 'F'; another user's stays unsent
+        Assert.Equal("1|1 / 2|F / 3|1 / 4|", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
+    End Sub
+
+    ''' <summary>The device's master tables after a sync, one "table: rows" line each.</summary>
+    Private Function fp_DeviceLists() As String
+        Return "Activity: " & gf_Rows("SELECT ActivityID, ActivityDescription, ActivityBillable, AC_MinHours FROM Activity ORDER BY 1", True) & vbLf &
+               "Expense: " & gf_Rows("SELECT ExpID, ExpenseDescription, ExpenseBillable, Cost FROM Expense ORDER BY 1", True) & vbLf &
+               "Employee: " & gf_Rows("SELECT EmployeeID, EmpName, EmpCostRate, EmpBillRate, IsSub, OverHeadFactor FROM Employee ORDER BY 1", True) & vbLf &
+               "Project: " & gf_Rows("SELECT ProjectID, trim(ProjectName) FROM Project ORDER BY 1", True)
+    End Function
+
+    <Fact>
+    Public Sub DesktopListsReplaceTheDevicesAsTheFiltersSelect()
+        gp_CreateDevice("INSERT INTO Activity VALUES ('OLD', 'Gone', 0, 0); INSERT INTO Project VALUES ('P9', 'Gone');")
+
+        ' activities From..To, expenses by group, active employees, the user's own active projects
+        Assert.Empty(fp_Sync(
+            Sub(f)
+                gp_Steps(f, False, False, True)
+                f.optFromAC.Checked = True : f.cmbACFrom.Text = "A1" : f.cmbACto.Text = "A2"
+                f.OptGroupExp.Checked = True : f.cmbGpExpFrom.Text = "XG1" : f.CmbGroupExpTO.Text = "XG1"
+                f.OptAllEmp.Checked = True
+                f.chkPMOnly.Checked = True : f.chkInActProj.Checked = False
+            End Sub, pb_Security:=False))
+        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5" & vbLf &
+                     "Expense: X2|Meals|False|25" & vbLf &
+                     "Employee: EMP1|Ann B Cole|40|100|False|1.5 / EMP2|Bob  Dunn|35|90|True|1" & vbLf &
+                     "Project: P1|Bridge / P3|Road", fp_DeviceLists())
+
+        ' active activities, expenses From..To, employees by group, all projects with inactive ones
+        Assert.Empty(fp_Sync(
+            Sub(f)
+                gp_Steps(f, False, False, True)
+                f.OptAllAC.Checked = True
+                f.OptFromEx.Checked = True : f.CmbExpFrom.Text = "X1" : f.CmbExpTO.Text = "X1"
+                f.optGroupEmp.Checked = True : f.cmbEmpGPFrom.Text = "EG1" : f.cmbEmpGPTo.Text = "EG1"
+                f.optAllProject.Checked = True : f.chkPMOnly.Checked = False : f.chkInActProj.Checked = True
+            End Sub, pb_Security:=False))
+        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5" & vbLf &
+                     "Expense: X1|Mileage|True|0.5" & vbLf &
+                     "Employee: EMP2|Bob  Dunn|35|90|True|1" & vbLf &
+                     "Project: P1|Bridge / P2|Tower / P3|Road / P4|Dam", fp_DeviceLists())
+    End Sub
+
+    Private Const ONE_ENTRY As String =
+        "INSERT INTO TimeEntry (TEID, EmployeeID, ProjectID, ActivityID, TEHours, aHours, TESendStatus, TEPosted, TEBillable, TEXtraWork, IsSub, TEOT, TEDate)" &
+        " VALUES (1, 'EMP1', 'P1', 'A1', '2', '2', '0', 0, 1, 0, 0, 0, '12/14/2026');"
+
+    <Fact>
+    Public Sub SyncStopsWhenTheDeviceIsNotReached()
+        ' the program's own pipe carries a licence, which the device refuses
+        gp_CreateDevice(ONE_ENTRY)
+        Dim ls_Boxes As List(Of String) = fp_Sync(Sub(f) gp_Steps(f, True, False, False), pb_Licensed:=True)
+        Assert.Equal(1, ls_Boxes.Count)
+        Assert.StartsWith("gp_OpenConnectionCE: ", ls_Boxes(0))
+        Assert.Contains("icen", ls_Boxes(0))
+        Assert.Equal("", Declares.gf_GetRegSetting("CE08", "GENERAL", "LASTSYNC_DB", ""))
+        Assert.Equal("1|0", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry", True))
+
+        ' no device database; once it is there, the next click reaches it
+        Dim ls_Device As String = Path.Combine(ms_Dir, "device", "My Documents", "BQCEDB9.sdf")
+        File.Move(ls_Device, ls_Device & ".away")
+        Assert.Equal({"gp_OpenConnectionCE: Cannot open database \My Documents\BQCEDB9.sdf"}, fp_Sync(
+            Sub(f) gp_Steps(f, True, False, False),
+            p_Again:=Sub(f)
+                         Assert.Equal("", Declares.gf_GetRegSetting("CE08", "GENERAL", "LASTSYNC_DB", ""))
+                         Assert.Equal("0", gf_Rows("SELECT COUNT(*) FROM TimeEntry"))
+                         File.Move(ls_Device & ".away", ls_Device)
+                     End Sub))
+        Assert.Equal("P1|2", gf_Rows("SELECT ProjectID, TEHours FROM TimeEntry"))
+    End Sub
+
+    <Fact>
+    Public Sub SyncWithNothingToSendEndsQuietly()
+        ' the second click finds the entry sent by the first one gone from the device
+        gp_CreateDevice(ONE_ENTRY)
+        Assert.Empty(fp_Sync(Sub(f) gp_Steps(f, True, True, False),
+                             p_Again:=Sub(f) Declares.gf_SaveRegSetting("CE08", "GENERAL", "LASTSYNC_DB", "")))
+        Assert.Equal(ms_Desktop, Declares.gf_GetRegSetting("CE08", "GENERAL", "LASTSYNC_DB", ""))
+        Assert.Equal("1|0", gf_Rows("SELECT (SELECT COUNT(*) FROM TimeEntry), (SELECT COUNT(*) FROM ExpenseLog)"))
+        Assert.Equal("", gf_Rows("SELECT TEID FROM TimeEntry", True))
     End Sub
 
 End Class
