@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.IO;
+using Dallerex.Data;
 using Dallerex.DesktopSqlCe;
 using Xunit;
 
@@ -110,6 +111,24 @@ namespace Dallerex.Tests
 			Assert.Equal(1, update.ExecuteNonQuery());
 			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM T", conn).ExecuteScalar());
 			Assert.Equal("F", new SqlCeCommand("SELECT Status FROM T WHERE Id = 2", conn).ExecuteScalar());
+		}
+
+		[Fact]
+		public void ParameterInfoReportsTheInferredTypes()
+		{
+			SqlCeConnection conn = NewDatabase("CREATE TABLE P (Id int, Name nvarchar(40), Born datetime, Note ntext)");
+			SqlCeCmd2 cmd = new SqlCeCmd2(conn.SqlCeDatabase, "UPDATE P SET Note = @note WHERE Name = @name AND Born BETWEEN @from AND @to AND Id IN (@a, @b) AND @x = 1");
+			Assert.Equal(7, cmd.GetParameterInfo());
+			Assert.Equal(OleDbType.WSTR, cmd.Parameters[0].SqlCeColumnType.OleDbType);
+			Assert.True(cmd.Parameters[0].SqlCeColumnType.IsLong);
+			Assert.Equal("@name", cmd.Parameters[1].ParameterName);
+			Assert.Equal(40, cmd.Parameters[1].Size);
+			Assert.Equal(OleDbType.DBTIMESTAMP, cmd.Parameters[3].SqlCeColumnType.OleDbType);
+			Assert.Equal(OleDbType.I4, cmd.Parameters[5].SqlCeColumnType.OleDbType);
+			Assert.Equal(OleDbType.I4, cmd.Parameters[6].SqlCeColumnType.OleDbType);
+
+			cmd.CommandText = "UPDATE Nowhere SET x = @x";
+			Assert.Equal("no such table: Nowhere", Assert.Throws<SqlCeException>(() => cmd.GetParameterInfo()).Message);
 		}
 
 		[Theory]

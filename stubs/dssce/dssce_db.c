@@ -1209,7 +1209,7 @@ int SqlCeCmdGetParamInfo(void *ph, int i)
 	Cmd *c = cmd_of(p, i);
 	if (p && dssce_pipe_is_open(p)) {
 		if (!c) { fail(p, E_FAIL, "Invalid command handle."); r = -1; }
-		else if (cmd_prepare(c, 0) != 1) r = -1;
+		else if (cmd_prepare(c, 0) != 1) { dssce_queue(p, CMD_FAIL, NULL, 0); r = 0; }   /* answered Fail, error kept */
 		else {
 			Buf b = { 0 };
 			buf_i32(&b, c->npt);
