@@ -278,7 +278,7 @@ Module mdlGetData
                                     If Trim$(l_sFSID) <> "" Then
                                         With l_ds.Tables("TETableDevice")
                                             objMain.fp_FeeSchedCheck(.Rows(l_iRec)("EmployeeID") & "", .Rows(l_iRec)("ProjectID") & "", .Rows(l_iRec)("ActivityID") & "",
-                                                                     l_sFSID & "", .Rows(l_iRec)("TEOT") * -1,
+                                                                     l_sFSID & "", Math.Abs(CShort(.Rows(l_iRec)("TEOT"))) * -1,
                                                                      l_ds.Tables("project").Rows(i)("ACRateSwitch") & "")
                                         End With
                                     Else
