@@ -13,7 +13,7 @@ DSSCE_TO = 001_Dallerex/src/bin/Debug/net48 001_Dallerex/tests/bin/Debug/net48 \
 NATIVE  = stubs/kernel32/libkernel32.so stubs/BQTimeLock90/libBQTimeLock90.so
 NATIVE_TO = 002_BillQuickCE2008/src/bin/Debug/net48 002_BillQuickCE2008/tests/bin/Debug/net48
 
-.PHONY: build test run
+.PHONY: build test run device
 build: $(DSSCE) $(NATIVE)
 	$(DOTNET) 001_Dallerex/tests/Dallerex.Tests.csproj
 	$(DOTNET) 002_BillQuickCE2008/tests/BillQuickCE2008.Tests.vbproj
@@ -34,3 +34,8 @@ $(NATIVE):
 
 run: build
 	MONO_IOMAP=all $(XVFB) mono 002_BillQuickCE2008/src/bin/Debug/net48/BillQuickCE2008.exe
+
+# the device database \My Documents\BQCEDB9.sdf in $DSSCE_DEVICE_DIR, made through 001 (Mono's csharp
+# shell): SqlCeDatabase.Create, then each statement of stubs/dssce/device-schema.sql
+device: build
+	cd 001_Dallerex/src/bin/Debug/net48 && csharp -r:Dallerex.dll -e 'var db = new Dallerex.DesktopSqlCe.SqlCeDatabase(new Dallerex.DesktopSqlCe.Pipe(), @"\My Documents\BQCEDB9.sdf"); db.GetPipe().OpenRAPI(); if (!db.Create(false)) throw new Exception("not created (is it there already?)"); foreach (var s in System.IO.File.ReadAllText("../../../../../stubs/dssce/device-schema.sql").Split(new[]{";"}, StringSplitOptions.None)) if (s.Trim() != "") new Dallerex.DesktopSqlCe.SqlCeCommand(s, new Dallerex.DesktopSqlCe.SqlCeConnection(db)).ExecuteNonQuery(); db.Close();'
