@@ -285,6 +285,22 @@ Public Class SyncTests
                      "Expense: X1|Mileage|True|0.5" & vbLf &
                      "Employee: EMP2|Bob  Dunn|35|90|True|1" & vbLf &
                      "Project: P1|Bridge / P2|Tower / P3|Road / P4|Dam", fp_DeviceLists())
+
+        ' activities and projects by group, all active expenses; with security on, a user who may not see others' entries
+        ' gets only himself, whatever the employee filter
+        Assert.Empty(fp_Sync(
+            Sub(f)
+                gp_Steps(f, False, False, True)
+                f.optGroupAC.Checked = True : f.cmbACGPFrom.Text = "AG1" : f.cmbACGPTo.Text = "AG1"
+                f.optAllExp.Checked = True
+                f.optGroupEmp.Checked = True : f.cmbEmpGPFrom.Text = "EG1" : f.cmbEmpGPTo.Text = "EG1"
+                f.optGroupProj.Checked = True : f.cmbProjectGPFrom.Text = "PG1" : f.cmbProjectGPTo.Text = "PG1"
+                f.chkPMOnly.Checked = False
+            End Sub))
+        Assert.Equal("Activity: A2|Drafting|False|0.5" & vbLf &
+                     "Expense: X1|Mileage|True|0.5 / X2|Meals|False|25" & vbLf &
+                     "Employee: EMP1|Ann B Cole|40|100|False|1.5" & vbLf &
+                     "Project: P3|Road", fp_DeviceLists())
     End Sub
 
     Private Const ONE_ENTRY As String =
@@ -319,7 +335,10 @@ Public Class SyncTests
     Public Sub SyncWithNothingToSendEndsQuietly()
         ' the second click finds the entry sent by the first one gone from the device
         gp_CreateDevice(ONE_ENTRY)
-        Assert.Empty(fp_Sync(Sub(f) gp_Steps(f, True, True, False),
+        Assert.Empty(fp_Sync(Sub(f)
+                                 gp_Steps(f, True, True, False)
+                                 f.chkDeleteTE.Checked = True
+                             End Sub,
                              p_Again:=Sub(f) Declares.gf_SaveRegSetting("CE08", "GENERAL", "LASTSYNC_DB", "")))
         Assert.Equal(ms_Desktop, Declares.gf_GetRegSetting("CE08", "GENERAL", "LASTSYNC_DB", ""))
         Assert.Equal("1|0", gf_Rows("SELECT (SELECT COUNT(*) FROM TimeEntry), (SELECT COUNT(*) FROM ExpenseLog)"))
