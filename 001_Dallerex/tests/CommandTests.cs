@@ -197,6 +197,23 @@ namespace Dallerex.Tests
 		}
 
 		[Fact]
+		public void AdapterOnAClosedConnectionFillsAgainAfterItClosesThePipe()
+		{
+			SqlCeConnection setup = NewDatabase("CREATE TABLE F (Id int)");
+			new SqlCeCommand("INSERT INTO F VALUES (7)", setup).ExecuteNonQuery();
+			string strFile = setup.SqlCeDatabase.FileName;
+			setup.Close();
+
+			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile);
+			SqlCeDataAdapter adapter = new SqlCeDataAdapter("SELECT Id FROM F", conn);
+			DataSet ds = new DataSet();
+			adapter.Fill(ds, "F");
+			Assert.False(conn.Pipe.IsOpen);
+			adapter.Fill(ds, "G");
+			Assert.Equal(7, ds.Tables["G"].Rows[0]["Id"]);
+		}
+
+		[Fact]
 		public void RolledBackTransactionLeavesNoRows()
 		{
 			SqlCeConnection conn = NewDatabase("CREATE TABLE X (Id int)");

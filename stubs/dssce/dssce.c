@@ -402,9 +402,9 @@ void *PipeNew(void)
 	return p;
 }
 
-static void pipe_close(Pipe *p)
+static void pipe_close(Pipe *p, int deleting)
 {
-	dssce_db_pipe_closed(p);
+	dssce_db_pipe_closed(p, deleting);
 	p->open = 0;
 	p->curdb = NULL;
 	q_clear(&p->cmds);
@@ -418,7 +418,7 @@ void PipeDelete(void *h)
 	dssce_lock();
 	Pipe *p = dssce_pipe(h);
 	if (p) {
-		pipe_close(p);
+		pipe_close(p, 1);
 		dssce_reg_del(p);
 		free(p);
 	}
@@ -515,7 +515,7 @@ BOOL PipeClose(void *h)
 {
 	dssce_lock();
 	Pipe *p = dssce_pipe(h);
-	if (p) pipe_close(p);
+	if (p) pipe_close(p, 0);
 	dssce_unlock();
 	return p != NULL;
 }

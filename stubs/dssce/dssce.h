@@ -124,7 +124,7 @@ int dssce_guid_parse(const char *s, unsigned char *g);
 void dssce_pipe_set_curdb(Pipe *p, void *db);
 void *dssce_pipe_curdb(Pipe *p);
 int dssce_pipe_is_open(Pipe *p);
-void dssce_db_pipe_closed(Pipe *p);     /* dssce_db.c: the pipe closes, its databases with it */
+void dssce_db_pipe_closed(Pipe *p, int deleting);  /* dssce_db.c: the pipe closes (or is deleted) */
 int dssce_db_write(Pipe *p, int code);  /* dssce_db.c: PipeWrite codes 520, 600-602; 0 if unknown */
 
 /* Provided by dssce_sql.c (dssce_sql.h) */

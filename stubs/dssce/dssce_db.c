@@ -951,11 +951,12 @@ static void db_close(Db *d)
 	d->index = -1;
 }
 
-/* the pipe closes: its databases, commands and rowsets go with it */
-void dssce_db_pipe_closed(Pipe *p)
+/* the pipe closes: its databases and rowsets go with it; its commands keep their text and
+   parameters for the next connection (a data adapter reuses its command), until deleted */
+void dssce_db_pipe_closed(Pipe *p, int deleting)
 {
 	for (int i = 0; i < g_ndbs; i++) if (g_dbs[i]->pipe == p) db_close(g_dbs[i]);
-	for (int i = 0; i < g_ncmds; i++) if (g_cmds[i] && g_cmds[i]->pipe == p) cmd_release(i);
+	for (int i = 0; i < g_ncmds; i++) if (g_cmds[i] && g_cmds[i]->pipe == p) { if (deleting) cmd_release(i); else cmd_unprepare(g_cmds[i]); }
 	for (int i = g_nrowsets - 1; i >= 0; i--) if (g_rowsets[i]->pipe == p) rs_free(g_rowsets[i]);
 }
 
