@@ -112,8 +112,8 @@ Public Class SyncTests
     ''' <summary>Shows the main window on a thread of its own, sets it up as its Verify button leaves
     ''' it behind the licence check, hands the program a pipe without licence (or the licensed one
     ''' its Load made), lets p_Setup tick the boxes and clicks Sync (then, given p_Again, runs it and
-    ''' clicks once more in the same window). Message boxes are answered
-    ''' (closed) and returned as "caption: text".</summary>
+    ''' clicks once more in the same window). Message boxes are answered (closed) and returned as
+    ''' "caption: text".</summary>
     Private Function fp_Sync(ByVal p_Setup As Action(Of frmMain), Optional ByVal pb_Security As Boolean = True,
                              Optional ByVal pb_Licensed As Boolean = False, Optional ByVal p_Again As Action(Of frmMain) = Nothing) As List(Of String)
         Dim ls_Boxes As New List(Of String)
@@ -162,6 +162,7 @@ Public Class SyncTests
                     objMain.Close()
                     ' closing saved this desktop database as the one to verify on the next start
                     Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
+                    m_cnGlobal = Nothing
                 Catch ex As Exception
                     lo_Error = ex
                 End Try
