@@ -9,16 +9,27 @@ namespace Dallerex.Tests
 	/// <summary>
 	/// Schema, renames, the DDL builders, identity, table copy and repair through the device.
 	/// </summary>
-	public class SchemaTests
+	public class SchemaTests : IDisposable
 	{
 		const string Customers = "CREATE TABLE Customer (Id int NOT NULL CONSTRAINT PK_Customer PRIMARY KEY, Name nvarchar(40) NOT NULL)";
 		const string Orders = "CREATE TABLE Orders (OrderId int IDENTITY(10,2) NOT NULL, CustomerId int, Amount money, "
 			+ "CONSTRAINT PK_Orders PRIMARY KEY (OrderId), "
 			+ "CONSTRAINT FK_Orders_Customer FOREIGN KEY (CustomerId) REFERENCES Customer (Id) ON DELETE CASCADE)";
 
-		static SqlCeDatabase NewDatabase(string strFile)
+		readonly Pipe m_pipe = TestDevice.Open();
+		readonly List<SqlCeDatabase> m_dbs = new List<SqlCeDatabase>();
+
+		public void Dispose()
 		{
-			SqlCeDatabase db = new SqlCeDatabase(TestDevice.Open(), strFile);
+			foreach (SqlCeDatabase db in m_dbs)
+				db.Dispose();
+			m_pipe.Dispose();
+		}
+
+		SqlCeDatabase NewDatabase(string strFile)
+		{
+			SqlCeDatabase db = new SqlCeDatabase(m_pipe, strFile);
+			m_dbs.Add(db);
 			Assert.True(db.Create(false));
 			Run(db, Customers, Orders, "CREATE INDEX IX_Amount ON Orders (Amount DESC)",
 				"INSERT INTO Customer VALUES (1, 'Ann')", "INSERT INTO Orders (CustomerId, Amount) VALUES (1, 5)",
@@ -30,12 +41,14 @@ namespace Dallerex.Tests
 		{
 			SqlCeConnection conn = new SqlCeConnection(db);
 			foreach (string s in sql)
-				new SqlCeCommand(s, conn).ExecuteNonQuery();
+				using (SqlCeCommand cmd = new SqlCeCommand(s, conn))
+					cmd.ExecuteNonQuery();
 		}
 
 		static object Scalar(SqlCeDatabase db, string sql)
 		{
-			return new SqlCeCommand(sql, new SqlCeConnection(db)).ExecuteScalar();
+			using (SqlCeCommand cmd = new SqlCeCommand(sql, new SqlCeConnection(db)))
+				return cmd.ExecuteScalar();
 		}
 
 		static SqlCeTable Load(SqlCeDatabase db, string strTable)
@@ -63,6 +76,7 @@ namespace Dallerex.Tests
 			param.Value = 2;
 			update.Parameters.Add(param);
 			Assert.Equal(1, update.ExecuteNonQuery());
+			update.Dispose();
 			Assert.Equal("F", Scalar(db, "SELECT TESendStatus FROM TimeEntry WHERE TEID = 2"));
 
 			Assert.Equal("Ann | Ann", Scalar(db, "SELECT Name + ' | ' + Name AS Display FROM Customer ORDER BY Id;"));
@@ -183,7 +197,8 @@ namespace Dallerex.Tests
 			SqlCeEngine engine = new SqlCeEngine(db.GetPipe());
 
 			engine.Repair(strSource, strRepaired, SqlCeRepairOption.RecoverCorruptedRows);
-			SqlCeDatabase repaired = new SqlCeDatabase(TestDevice.Open(), strRepaired);
+			SqlCeDatabase repaired = new SqlCeDatabase(m_pipe, strRepaired);
+			m_dbs.Add(repaired);
 			Assert.True(repaired.Open());
 			Assert.Equal(2, Convert.ToInt32(Scalar(repaired, "SELECT COUNT(*) FROM Orders")));
 			Assert.Equal("PK_Orders", Load(repaired, "Orders").PrimaryKey.Name);
