@@ -153,6 +153,8 @@ namespace Dallerex.Tests
 				Assert.Equal(2 * n, reader.GetValue(2));
 			}
 			Assert.Equal(3, n);
+			if (mode != SqlCeDataReaderMode.Buffered)
+				Assert.False(reader.Read());
 			reader.Close();
 		}
 

@@ -514,6 +514,7 @@ typedef struct Rowset {
 	int nrows;
 	Val *rows;              /* nrows * ncols */
 	int cur, buf_pos, buf_end, next_fetch, fetched;
+	int past_end;           /* the cursor moved past the last row */
 	int affected;
 	/* table rowsets: rows read again after writes, the current row kept by its rowid */
 	char *table, *order;
@@ -1296,7 +1297,7 @@ void *SqlCmdExecute(void *ph, void *h, int *err)
 	else {
 		int i = sc->props.iIndex, hr = E_FAIL;
 		Cmd *c = cmd_of(p, i);
-		if (!c) c = g_cmds[i = new_cmd(p)];
+		if (!c) { i = new_cmd(p); c = g_cmds[i]; }
 		if (sc->sql) cmd_set_text(c, sc->sql);
 		cmd_free_params(c);
 		for (int k = 0; k < sc->n; k++) add_param(&c->params, &c->nparams, sc->v[k].d, sc->v[k].len, sc->v[k].null ? 3 : 0);
@@ -1478,8 +1479,9 @@ static BOOL rs_move(void *ph, void *h, int i, int rel)
 	BOOL ok = 0;
 	(void)ph;
 	if (r) {
-		if (rel) i += r->cur;
+		if (rel) i += r->cur >= 0 ? r->cur : r->past_end ? r->nrows : -1;
 		ok = i >= 0 && i < r->nrows;
+		r->past_end = i >= r->nrows;
 		rs_setcur(r, i);
 		r->next_fetch = ok ? i : r->nrows;
 	}
