@@ -4,8 +4,9 @@
  *
  * This file: database objects and the pipe's current database (SelectServer), transactions,
  * commands with parameters (their types inferred from the statement and the tables' declared
- * types, since none arrive), command rowsets, the columns rowset and the errors of the
- * 31 reply. Values follow the storage convention described in dssce.h.
+ * types, since none arrive), command rowsets, the columns rowset, table rowsets (rowid
+ * bookmark, index order, seek, writes) and the errors of the 31 reply. Values follow the
+ * storage convention described in dssce.h.
  */
 #define _GNU_SOURCE
 #include <stdio.h>
