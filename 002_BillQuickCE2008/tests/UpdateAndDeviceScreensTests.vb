@@ -22,6 +22,8 @@ Public Class UpdateAndDeviceScreensTests
     Public Sub Dispose() Implements IDisposable.Dispose
         gp_OpenConnectionCE(False)
         m_cnGlobal = Nothing
+        If m_pipe IsNot Nothing Then m_pipe.Dispose()
+        m_pipe = Nothing
         Directory.Delete(ms_Dir, True)
     End Sub
 
