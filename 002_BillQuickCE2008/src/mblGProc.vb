@@ -672,7 +672,7 @@ DoneCatch:
     Public Function gf_IsProjectTaxExempted(ByVal strProjectID As String) As Boolean
         Try
             Dim strSQL As String = "SELECT NoTax FROM Project WHERE ProjectID='" & strProjectID.Trim().Replace("'", "''") & "';"
-            Return gf_ExecuteQueryScalar(strSQL) <> 0
+            Return CBool(gf_ExecuteQueryScalar(strSQL))
         Catch ex As Exception
 
         End Try
