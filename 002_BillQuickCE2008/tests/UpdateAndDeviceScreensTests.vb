@@ -24,6 +24,8 @@ Public Class UpdateAndDeviceScreensTests
         m_cnGlobal = Nothing
         If m_pipe IsNot Nothing Then m_pipe.Dispose()
         m_pipe = Nothing
+        ' A new user has no update waiting to be installed on exit.
+        Declares.gp_WritetoReg("Software\BRINOMEX\CE08", "RunUpdate", "0")
         Directory.Delete(ms_Dir, True)
     End Sub
 
@@ -59,28 +61,31 @@ Public Class UpdateAndDeviceScreensTests
     End Function
 
     ''' <summary>A plain HTTP server on 127.0.0.1 answering, as a proxy would, the absolute URLs that
-    ''' it is sent with the file of their path; returns its port.</summary>
-    Private Shared Function gf_Serve(ByVal p_Files As Dictionary(Of String, Byte())) As Integer
+    ''' it is sent with the file of their path, until it is stopped.</summary>
+    Private Shared Function gf_Serve(ByVal p_Files As Dictionary(Of String, Byte())) As Sockets.TcpListener
         Dim l_Listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l_Listener.Start()
         Dim lth_Server As New Thread(
             Sub()
-                Do
-                    Using l_Client As Sockets.TcpClient = l_Listener.AcceptTcpClient(), l_Stream As Stream = l_Client.GetStream()
-                        Dim l_Reader As New StreamReader(l_Stream)
-                        Dim ls_Url As String = l_Reader.ReadLine().Split(" "c)(1)
-                        Do While l_Reader.ReadLine() <> ""
-                        Loop
-                        Dim lb_Body As Byte() = Nothing
-                        Dim ls_Status As String = If(p_Files.TryGetValue(New Uri(ls_Url).AbsolutePath, lb_Body), "200 OK", "404 Not Found")
-                        Dim lb_Head As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 " & ls_Status & vbCrLf & "Content-Length: " & If(lb_Body Is Nothing, 0, lb_Body.Length) & vbCrLf & vbCrLf)
-                        l_Stream.Write(lb_Head, 0, lb_Head.Length)
-                        If lb_Body IsNot Nothing Then l_Stream.Write(lb_Body, 0, lb_Body.Length)
-                    End Using
-                Loop
+                Try
+                    Do
+                        Using l_Client As Sockets.TcpClient = l_Listener.AcceptTcpClient(), l_Stream As Stream = l_Client.GetStream()
+                            Dim l_Reader As New StreamReader(l_Stream)
+                            Dim ls_Url As String = l_Reader.ReadLine().Split(" "c)(1)
+                            Do While l_Reader.ReadLine() <> ""
+                            Loop
+                            Dim lb_Body As Byte() = Nothing
+                            Dim ls_Status As String = If(p_Files.TryGetValue(New Uri(ls_Url).AbsolutePath, lb_Body), "200 OK", "404 Not Found")
+                            Dim lb_Head As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 " & ls_Status & vbCrLf & "Content-Length: " & If(lb_Body Is Nothing, 0, lb_Body.Length) & vbCrLf & vbCrLf)
+                            l_Stream.Write(lb_Head, 0, lb_Head.Length)
+                            If lb_Body IsNot Nothing Then l_Stream.Write(lb_Body, 0, lb_Body.Length)
+                        End Using
+                    Loop
+                Catch ex As Exception   ' stopped
+                End Try
             End Sub) With {.IsBackground = True}
         lth_Server.Start()
-        Return CType(l_Listener.LocalEndpoint, IPEndPoint).Port
+        Return l_Listener
     End Function
 
     ''' <summary>The update list as the code reads it: a label line, then the value line, for major,
@@ -97,7 +102,8 @@ Public Class UpdateAndDeviceScreensTests
         Dim l_Version As Version = GetType(frmUpdate).Assembly.GetName().Version
         Dim l_Files As New Dictionary(Of String, Byte()) From {
             {"/UserService/BQCE2008Updates.txt", gf_UpdateList(l_Version)}, {"/UserService/CEUpdate.exe", Guid.NewGuid().ToByteArray()}}
-        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & gf_Serve(l_Files))
+        Dim l_Server As Sockets.TcpListener = gf_Serve(l_Files)
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & CType(l_Server.LocalEndpoint, IPEndPoint).Port)
         WebRequest.DefaultWebProxy = WebRequest.GetSystemWebProxy()
         gs_AppPath = ms_Dir
         Dim ls_Boxes As List(Of String) = gf_OnUiThread(
@@ -110,6 +116,7 @@ Public Class UpdateAndDeviceScreensTests
                 Assert.Contains("Upgrade Version available = " & l_Version.Major & "." & l_Version.Minor & "." & (l_Version.Build + 1), lfrm_Update.txtMessage.Text)
                 lfrm_Update.cmdDownload.PerformClick()
             End Sub)
+        l_Server.Stop()
         Assert.Equal({"Message: Download completed successfully!"}, ls_Boxes)
         Assert.Equal(l_Files("/UserService/CEUpdate.exe"), File.ReadAllBytes(Path.Combine(ms_Dir, "CEUpdate.exe")))
         ' Sub Main offers to Shell the downloaded file on exit while RunUpdate is "1".
