@@ -22,7 +22,7 @@ build: $(DSSCE) $(NATIVE)
 
 test: build
 	rm -f TestResults.xml
-	HOME=$$(mktemp -d) MONO_IOMAP=all $(XVFB) mono --debug $(XUNIT) $(TESTS) -noshadow -nologo -xml TestResults.xml
+	HOME=$$(mktemp -d) MONO_IOMAP=all $(XVFB) mono --debug $(XUNIT) $(TESTS) -noshadow -noappdomain -nologo -xml TestResults.xml
 
 $(DSSCE): $(wildcard stubs/dssce/*.c stubs/dssce/*.h)
 	gcc -O2 -Wall -shared -fPIC -o $@ $(filter %.c,$^) -lsqlite3 -lpthread -lm

@@ -53,7 +53,7 @@ Public Class SyncTests
 
     ''' <summary>A file under stubs/, found from the test assembly's folder upwards.</summary>
     Private Shared Function gf_Stub(ByVal ps_Name As String) As String
-        Dim ls_Dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim ls_Dir As String = Path.GetDirectoryName(GetType(StartTests).Assembly.Location)
         Do Until Directory.Exists(Path.Combine(ls_Dir, "stubs"))
             ls_Dir = Path.GetDirectoryName(ls_Dir.TrimEnd("/"c))
         Loop

@@ -133,7 +133,7 @@ Public Class UpdateAndDeviceScreensTests
         Dim l_Db As New SqlCeDatabase(m_pipe, "\My Documents\BQCEDB9.sdf")
         Assert.True(l_Db.Create(False))
         l_Db.Close()
-        Dim ls_Dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim ls_Dir As String = Path.GetDirectoryName(GetType(StartTests).Assembly.Location)
         Do Until Directory.Exists(Path.Combine(ls_Dir, "stubs"))
             ls_Dir = Path.GetDirectoryName(ls_Dir.TrimEnd("/"c))
         Loop
