@@ -131,22 +131,21 @@ namespace Dallerex.Tests
 		}
 
 		[Fact]
-		public void BuilderDdlDropsAndRecreatesKeysAndIndexes()
+		public void DisconnectAndReconnectDropAndRecreateKeysAndIndexes()
 		{
 			SqlCeDatabase db = NewDatabase(NewFile());
 			SqlCeTable orders = Load(db, "Orders");
 			SqlCeTable customer = (SqlCeTable)db.Tables["Customer"];
-			SqlCeIndex pk = orders.PrimaryKey, index = orders.Indexes["IX_Amount"];
-			SqlCeForeignKey fk = orders.ForeignKeys["FK_Orders_Customer"];
+			SqlCeIndex pk = orders.PrimaryKey;
 
-			Run(db, fk.DropCommand, index.DropCommand, pk.DropCommand);
+			db.DisconnectTable(orders);
 			SqlCeTable bare = Load(db, "Orders");
 			Assert.Null(bare.PrimaryKey);
 			Assert.Empty(bare.Indexes);
 			Assert.Empty(bare.ForeignKeys);
 			Run(db, "INSERT INTO Orders (CustomerId, Amount) VALUES (99, 1)", "DELETE FROM Orders WHERE CustomerId = 99");
 
-			Run(db, pk.CreateCommand, index.CreateCommand, fk.CreateCommand);
+			db.ReconnectTable(orders);
 			SqlCeTable back = Load(db, "Orders");
 			Assert.Equal("PK_Orders", back.PrimaryKey.Name);
 			Assert.Equal(Collation.DESC, back.Indexes["IX_Amount"].Columns[0].Collation);
