@@ -5,7 +5,6 @@
 ' the program's pipe is one opened without a licence.
 Imports System.IO
 Imports System.Reflection
-Imports System.Threading
 Imports BillQuickCE2008
 Imports Dallerex.DesktopSqlCe
 Imports Mono.Data.Sqlite
@@ -51,34 +50,6 @@ Public Class SyncTests
         Directory.Delete(ms_Dir, True)
     End Sub
 
-    ''' <summary>A file under stubs/, found from the test assembly's folder upwards.</summary>
-    Private Shared Function gf_Stub(ByVal ps_Name As String) As String
-        Dim ls_Dir As String = Path.GetDirectoryName(GetType(StartTests).Assembly.Location)
-        Do Until Directory.Exists(Path.Combine(ls_Dir, "stubs"))
-            ls_Dir = Path.GetDirectoryName(ls_Dir.TrimEnd("/"c))
-        Loop
-        Return Path.Combine(ls_Dir, "stubs", ps_Name)
-    End Function
-
-    ''' <summary>Creates the device database \My Documents\BQCEDB9.sdf in $DSSCE_DEVICE_DIR through
-    ''' 001: SqlCeDatabase.Create, then each statement of device-schema.sql and of ps_Rows.</summary>
-    Public Shared Sub gp_CreateDevice(ByVal ps_Rows As String)
-        Using l_Pipe As New Pipe()
-            l_Pipe.OpenRAPI()
-            Dim l_Db As New SqlCeDatabase(l_Pipe, "\My Documents\BQCEDB9.sdf")
-            Assert.True(l_Db.Create(False), "device database not created")
-            Dim l_Cn As New SqlCeConnection(l_Db)
-            For Each ls_Sql As String In (File.ReadAllText(gf_Stub("dssce/device-schema.sql")) & ps_Rows).Split(";"c)
-                If ls_Sql.Trim() <> "" Then
-                    Using l_Cmd As New SqlCeCommand(ls_Sql, l_Cn)
-                        l_Cmd.ExecuteNonQuery()
-                    End Using
-                End If
-            Next
-            l_Db.Close()
-        End Using
-    End Sub
-
     Private Sub gp_Desktop(ByVal ps_Sql As String)
         Using l_Cn As New SqliteConnection("Data Source=" & ms_Desktop)
             l_Cn.Open()
@@ -109,70 +80,47 @@ Public Class SyncTests
             Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))))
     End Function
 
-    ''' <summary>Shows the main window on a thread of its own, sets it up as its Verify button leaves
-    ''' it behind the licence check, hands the program a pipe without licence (or the licensed one
+    ''' <summary>Shows the main window as a user at the screen (gf_AsUser), sets it up as its Verify button
+    ''' leaves it behind the licence check, hands the program a pipe without licence (or the licensed one
     ''' its Load made), lets p_Setup tick the boxes and clicks Sync (then, given p_Again, runs it and
     ''' clicks once more in the same window). Message boxes are answered (closed) and returned as
     ''' "caption: text".</summary>
     Private Function fp_Sync(ByVal p_Setup As Action(Of frmMain), Optional ByVal pb_Security As Boolean = True,
                              Optional ByVal pb_Licensed As Boolean = False, Optional ByVal p_Again As Action(Of frmMain) = Nothing) As List(Of String)
-        Dim ls_Boxes As New List(Of String)
-        Dim lo_Error As Exception = Nothing
         gp_Desktop("DELETE FROM SecurityTable; INSERT INTO SecurityTable VALUES ('SUPERVISOR', 0, '" & gf_crypt("E", "BRINOMEX", "sup") & "|" & If(pb_Security, "1", "0") & "')," &
                    " ('EMP1', 0, '" & gf_crypt("E", "BRINOMEX", "pw") & "|1');")
-        Dim lth_Window As New Thread(
+        Return gf_AsUser(
             Sub()
-                Dim ltmr_User As New System.Windows.Forms.Timer With {.Interval = 200}
-                AddHandler ltmr_User.Tick,
-                    Sub()
-                        For Each lfrm_Open As Form In Application.OpenForms.Cast(Of Form).ToList()
-                            If TypeOf lfrm_Open Is frmMain OrElse Not lfrm_Open.Visible Then Continue For
-                            Dim lfi_Text As FieldInfo = lfrm_Open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                            ls_Boxes.Add(lfrm_Open.Text & ": " & If(lfi_Text IsNot Nothing, lfi_Text.GetValue(lfrm_Open), ""))
-                            lfrm_Open.Close()
-                        Next
-                    End Sub
-                ltmr_User.Start()
-                Try
-                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "Load_Wizard", "1")
-                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
-                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "CHKSQLSERVER", "0")
-                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "LASTSYNC_DB", "")
-                    m_cnGlobal = Nothing
-                    objMain = New frmMain()
-                    objMain.Show()
-                    ' what the Verify button does on both sides of the licence check
-                    objMain.txtDataPath.Text = ms_Desktop
-                    mblGProc.gs_ConnectString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ms_Desktop
-                    gp_cnGlobal(False)
-                    objMain.txtUserID.Text = "EMP1"
-                    objMain.txtPwd.Text = "pw"
-                    For Each ls_Method As String In {"fp_CheckUser", "fp_TimeIncr"}
-                        Dim l_Method As MethodInfo = GetType(frmMain).GetMethod(ls_Method, BindingFlags.NonPublic Or BindingFlags.Instance)
-                        l_Method.Invoke(objMain, If(l_Method.GetParameters().Length = 0, Nothing, New Object() {"EMP1", "pw"}))
-                    Next
-                    objMain.cmdSync.Enabled = True
-                    If Not pb_Licensed Then m_pipe = New Pipe()
-                    p_Setup(objMain)
+                Declares.gf_SaveRegSetting("CE08", "GENERAL", "Load_Wizard", "1")
+                Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
+                Declares.gf_SaveRegSetting("CE08", "GENERAL", "CHKSQLSERVER", "0")
+                Declares.gf_SaveRegSetting("CE08", "GENERAL", "LASTSYNC_DB", "")
+                m_cnGlobal = Nothing
+                objMain = New frmMain()
+                objMain.Show()
+                ' what the Verify button does on both sides of the licence check
+                objMain.txtDataPath.Text = ms_Desktop
+                mblGProc.gs_ConnectString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & ms_Desktop
+                gp_cnGlobal(False)
+                objMain.txtUserID.Text = "EMP1"
+                objMain.txtPwd.Text = "pw"
+                For Each ls_Method As String In {"fp_CheckUser", "fp_TimeIncr"}
+                    Dim l_Method As MethodInfo = GetType(frmMain).GetMethod(ls_Method, BindingFlags.NonPublic Or BindingFlags.Instance)
+                    l_Method.Invoke(objMain, If(l_Method.GetParameters().Length = 0, Nothing, New Object() {"EMP1", "pw"}))
+                Next
+                objMain.cmdSync.Enabled = True
+                If Not pb_Licensed Then m_pipe = New Pipe()
+                p_Setup(objMain)
+                objMain.cmdSync.PerformClick()
+                If p_Again IsNot Nothing Then
+                    p_Again(objMain)
                     objMain.cmdSync.PerformClick()
-                    If p_Again IsNot Nothing Then
-                        p_Again(objMain)
-                        objMain.cmdSync.PerformClick()
-                    End If
-                    objMain.Close()
-                    ' closing saved this desktop database as the one to verify on the next start
-                    Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
-                    m_cnGlobal = Nothing
-                Catch ex As Exception
-                    lo_Error = ex
-                End Try
-                ltmr_User.Stop()
-            End Sub)
-        lth_Window.SetApartmentState(ApartmentState.STA)
-        lth_Window.Start()
-        Assert.True(lth_Window.Join(60000), "the sync did not end")
-        If lo_Error IsNot Nothing Then Throw New Exception("sync", lo_Error)
-        Return ls_Boxes
+                End If
+                objMain.Close()
+                ' closing saved this desktop database as the one to verify on the next start
+                Declares.gf_SaveRegSetting("CE08", "GENERAL", "DBPATH", "")
+                m_cnGlobal = Nothing
+            End Sub, pb_Caption:=True)
     End Function
 
     Private Shared Sub gp_Steps(ByVal pfrm As frmMain, ByVal pb_TE As Boolean, ByVal pb_EE As Boolean, ByVal pb_P2D As Boolean)

@@ -4,7 +4,6 @@
 ' connection (m_cnGlobal) and a pipe opened without licence.
 Imports System.IO
 Imports System.Net
-Imports System.Reflection
 Imports System.Threading
 Imports BillQuickCE2008
 Imports Dallerex.DesktopSqlCe
@@ -29,35 +28,14 @@ Public Class UpdateAndDeviceScreensTests
         Directory.Delete(ms_Dir, True)
     End Sub
 
-    ''' <summary>Runs p_Job on a thread of its own, in the device's culture (en-US); message boxes
-    ''' are answered (closed) and returned as "caption: text".</summary>
+    ''' <summary>Runs p_Job as a user at the screen (gf_AsUser) in the device's culture (en-US); message
+    ''' boxes are answered (closed) and returned as "caption: text".</summary>
     Private Shared Function gf_OnUiThread(ByVal p_Job As Action) As List(Of String)
-        Dim ls_Boxes As New List(Of String)
-        Dim lo_Error As Exception = Nothing
-        Dim lth_Ui As New Thread(
+        Return gf_AsUser(
             Sub()
                 Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
-                Dim ltmr_User As New System.Windows.Forms.Timer With {.Interval = 200}
-                AddHandler ltmr_User.Tick,
-                    Sub()
-                        For Each lfrm_Box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                            ls_Boxes.Add(lfrm_Box.Text & ": " & lfrm_Box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lfrm_Box))
-                            lfrm_Box.Close()
-                        Next
-                    End Sub
-                ltmr_User.Start()
-                Try
-                    p_Job()
-                Catch ex As Exception
-                    lo_Error = ex
-                End Try
-                ltmr_User.Stop()
-            End Sub)
-        lth_Ui.SetApartmentState(ApartmentState.STA)
-        lth_Ui.Start()
-        Assert.True(lth_Ui.Join(60000), "the job did not end")
-        If lo_Error IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(lo_Error).Throw()
-        Return ls_Boxes
+                p_Job()
+            End Sub, pb_Caption:=True)
     End Function
 
     ''' <summary>A plain HTTP server on 127.0.0.1 answering, as a proxy would, the absolute URLs that
@@ -127,22 +105,12 @@ Public Class UpdateAndDeviceScreensTests
     ''' pipe opened without licence.</summary>
     Private Sub gp_Device()
         Environment.SetEnvironmentVariable("DSSCE_DEVICE_DIR", ms_Dir)
+        gp_CreateDevice("INSERT INTO Employee VALUES ('E01', 'Ann Cole', 40, 95, 0, 1.5);" &
+                "INSERT INTO Project VALUES ('P100', 'Harbour Bridge'); INSERT INTO Activity VALUES ('DES', 'Design', 1, 0.25);" &
+                "INSERT INTO Expense VALUES ('MIL', 'Mileage', 1, 0.55)")
         m_pipe = New Pipe()
         m_pipe.OpenRAPI()
         m_cnGlobal = Nothing
-        Dim l_Db As New SqlCeDatabase(m_pipe, "\My Documents\BQCEDB9.sdf")
-        Assert.True(l_Db.Create(False))
-        l_Db.Close()
-        Dim ls_Dir As String = Path.GetDirectoryName(GetType(StartTests).Assembly.Location)
-        Do Until Directory.Exists(Path.Combine(ls_Dir, "stubs"))
-            ls_Dir = Path.GetDirectoryName(ls_Dir.TrimEnd("/"c))
-        Loop
-        Dim ls_Schema As String = String.Join(vbLf, File.ReadAllLines(Path.Combine(ls_Dir, "stubs", "dssce", "device-schema.sql")).Where(Function(l) Not l.StartsWith("--")))
-        For Each ls_Sql As String In (ls_Schema & ";INSERT INTO Employee VALUES ('E01', 'Ann Cole', 40, 95, 0, 1.5);" &
-                "INSERT INTO Project VALUES ('P100', 'Harbour Bridge'); INSERT INTO Activity VALUES ('DES', 'Design', 1, 0.25);" &
-                "INSERT INTO Expense VALUES ('MIL', 'Mileage', 1, 0.55)").Split(";"c).Where(Function(s) s.Trim() <> "")
-            gf_ExecuteNonQuery(ls_Sql)
-        Next
     End Sub
 
     Private Shared Function gf_Row(ByVal ps_Sql As String) As String
