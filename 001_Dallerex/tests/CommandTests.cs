@@ -242,6 +242,8 @@ namespace Dallerex.Tests
 			new SqlCeCommand("INSERT INTO E VALUES (1)", conn).ExecuteNonQuery();
 			e = Assert.Throws<SqlCeException>(() => new SqlCeCommand("INSERT INTO E VALUES (1)", conn).ExecuteNonQuery());
 			Assert.Contains("UNIQUE constraint failed", e.Message);
+			e = Assert.Throws<SqlCeException>(() => new SqlCeCommand("SELECT \"Nope\" FROM E", conn).ExecuteReader());
+			Assert.Equal("no such column: Nope", e.Message);
 		}
 	}
 }

@@ -180,6 +180,9 @@ static int db_open(void *ph, void *h, RSQL_DATABASE *props, int create)
 		} else {
 			sqlite3_busy_timeout(s, props->nLockTimeout > 0 ? props->nLockTimeout : 2000);
 			sqlite3_exec(s, "PRAGMA foreign_keys=ON", NULL, NULL, NULL);
+			/* a double-quoted name is a name: one that is no column is an error, not a string */
+			sqlite3_db_config(s, SQLITE_DBCONFIG_DQS_DML, 0, NULL);
+			sqlite3_db_config(s, SQLITE_DBCONFIG_DQS_DDL, 0, NULL);
 			d->db = s;
 			d->pipe = p;
 			d->index = g_next_index++;
@@ -1734,7 +1737,7 @@ void *TableOpen(void *ph, const uint16_t *table, const uint16_t *index, int *err
 	/* the index's key columns (an index of the table, or the primary key by its PK name) */
 	int kcol[1024], kdesc[1024], nk = 0;
 	if (ix && *ix) {
-		q = sqlite3_mprintf("SELECT x.cid, x.desc FROM pragma_index_list(\"%w\") l, pragma_index_xinfo(l.name) x "
+		q = sqlite3_mprintf("SELECT x.cid, x.desc FROM pragma_index_list(%Q) l, pragma_index_xinfo(l.name) x "
 			"WHERE l.name = %Q COLLATE NOCASE AND x.key ORDER BY x.seqno", t, ix);
 		if (sqlite3_prepare_v2(d->db, q, -1, &st, NULL) == SQLITE_OK) {
 			while (sqlite3_step(st) == SQLITE_ROW && nk < 1024) {
