@@ -166,5 +166,28 @@ namespace Dallerex.Tests
 			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM Tgt", conn).ExecuteScalar());
 			Assert.Equal(0, db.GetPipe().MessageCount);
 		}
+
+		[Fact]
+		public void WritesToARowDeletedBehindTheTableRaiseTheDeviceError()
+		{
+			SqlCeDatabase db = NewDatabase("CREATE TABLE Item (Id int NOT NULL PRIMARY KEY, Name nvarchar(20))",
+				"INSERT INTO Item VALUES (1, 'first')", "INSERT INTO Item VALUES (2, 'second')");
+			SqlCeConnection conn = new SqlCeConnection(db);
+			SqlCeTableAdapter adapter = new SqlCeTableAdapter(db, "Item");
+			System.Data.DataTable t = new System.Data.DataTable("Item");
+			adapter.Fill(t);
+			new SqlCeCommand("DELETE FROM Item WHERE Id = 1", conn).ExecuteNonQuery();
+			t.Rows[0]["Name"] = "one";
+			Assert.Throws<SqlCeException>(() => adapter.Update(t));
+
+			SqlCeRowset rs = new SqlCeTable(db, "Item").Open();
+			Assert.True(rs.MoveFirst());
+			new SqlCeCommand("DELETE FROM Item", conn).ExecuteNonQuery();
+			rs.PrepareRow();
+			rs.SetValue(2, "two");
+			Assert.False(rs.Update());
+			Assert.False(rs.Delete());
+			rs.Close();
+		}
 	}
 }

@@ -1882,6 +1882,7 @@ static int tbl_write(Rowset *r, sqlite3_int64 rowid)
 		if (rc == SQLITE_DONE) rc = SQLITE_OK;
 	}
 	if (rc != SQLITE_OK) { fail(r->pipe, hr_of(rc), "%s", sqlite3_errmsg(db)); return 0; }
+	if (rowid >= 0 && !sqlite3_changes(db)) { fail(r->pipe, DB_E_BADBOOKMARK, "There is no current row."); return 0; }
 	r->cur_rowid = rowid < 0 ? sqlite3_last_insert_rowid(db) : rowid;
 	r->dirty = 1;
 	for (int i = 0; i < g_nrowsets; i++)
@@ -1946,6 +1947,7 @@ BOOL TableDelete(void *ph, void *h)
 		ok = sqlite3_exec(db, q, NULL, NULL, NULL) == SQLITE_OK;
 		sqlite3_free(q);
 		if (!ok) fail(r->pipe, hr_of(sqlite3_errcode(db)), "%s", sqlite3_errmsg(db));
+		else if (!sqlite3_changes(db)) { ok = 0; fail(r->pipe, DB_E_BADBOOKMARK, "There is no current row."); }
 		else {
 			r->cur_rowid = -1;
 			for (int i = 0; i < g_nrowsets; i++)
@@ -1968,13 +1970,15 @@ BOOL GetRowData(void *ph, void *h, int code)
 	return ok;
 }
 
-/* a failed MoveBook leaves no current row */
+/* a failed MoveBook leaves no current row; a table's rows are read again first, so the bookmark
+   of a row deleted behind the rowset is not found */
 BOOL MoveBook(void *ph, void *h, uint32_t bm)
 {
 	(void)ph;
 	dssce_lock();
-	Rowset *r = rs_get(h);
+	Rowset *r = rs_of(h);
 	int i = -1;
+	if (r && r->table) tbl_reload(r);
 	for (int k = 0; r && r->rowids && k < r->nrows; k++) if ((uint32_t)r->rowids[k] == bm) { i = k; break; }
 	if (r) { rs_setcur(r, i); r->next_fetch = i >= 0 ? i : r->nrows; }
 	dssce_unlock();
