@@ -387,6 +387,7 @@ namespace Dallerex.DesktopSqlCe
 
 			string[] arrResult = null;
 
+			this.Select();
 			m_pipe.Write(CommandCode.SchemaGetTables);
 
 			if (m_pipe.WaitFor(CommandCode.SchemaTableList))
