@@ -232,6 +232,28 @@ namespace Dallerex.Tests
 		}
 
 		[Fact]
+		public void TwoDatabasesOnOnePipeKeepTheirOwnTablesAndTransactions()
+		{
+			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int)");
+			SqlCeDatabase db2 = new SqlCeDatabase(conn1.Pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
+			Assert.True(db2.Create(false));
+			SqlCeConnection conn2 = new SqlCeConnection(db2);
+			new SqlCeCommand("CREATE TABLE Two (Id int)", conn2).ExecuteNonQuery();
+			Assert.Equal(new[] { "One" }, conn1.SqlCeDatabase.GetTableNames());
+
+			new SqlCeCommand("INSERT INTO Two VALUES (1)", conn2).ExecuteNonQuery();
+			SqlCeTransaction tx = conn1.BeginTransaction();
+			new SqlCeCommand("INSERT INTO One VALUES (1)", conn1).ExecuteNonQuery();
+			tx.Rollback();
+			tx = conn1.BeginTransaction();
+			new SqlCeCommand("INSERT INTO One VALUES (2)", conn1).ExecuteNonQuery();
+			new SqlCeCommand("INSERT INTO Two VALUES (2)", conn2).ExecuteNonQuery();
+			tx.Commit();
+			Assert.Equal(2, new SqlCeCommand("SELECT SUM(Id) FROM One", conn1).ExecuteScalar());
+			Assert.Equal(3, new SqlCeCommand("SELECT SUM(Id) FROM Two", conn2).ExecuteScalar());
+		}
+
+		[Fact]
 		public void BadStatementsRaiseTheDeviceMessage()
 		{
 			SqlCeConnection conn = NewDatabase("CREATE TABLE E (Id int PRIMARY KEY)");

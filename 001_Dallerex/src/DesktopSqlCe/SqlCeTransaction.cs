@@ -10,26 +10,29 @@ namespace Dallerex.DesktopSqlCe
 	public class SqlCeTransaction : DbTransaction
     {
         private Pipe m_pipe;
+        private SqlCeDatabase m_db;
         private bool m_bTerminated;
         private SqlCeConnection m_connection;
 		internal SqlCeTransaction(SqlCeConnection conn)
         {
             this.m_connection = conn;
-            this.Construct(conn.Pipe);
+            this.Construct(conn.SqlCeDatabase);
 		}
 
         internal SqlCeTransaction(SqlCeDatabase db)
         {
-            this.Construct(db.GetPipe());
+            this.Construct(db);
         }
 
         /// <summary>
         /// Sends the begin command and waits for the device reply before the transaction counts as
-        /// open, so a failed begin throws and leaves no live transaction.
+        /// open, so a failed begin throws and leaves no live transaction. Begin, commit and rollback
+        /// select the database first, so they reach it on a pipe that serves several databases.
         /// </summary>
-        private void Construct(Pipe pipe)
+        private void Construct(SqlCeDatabase db)
         {
-            this.m_pipe = pipe;
+            this.m_db = db;
+            this.m_pipe = db.GetPipe();
 			m_pipe.Write(CommandCode.BeginTransaction);
             this.HandleReturn();
             this.m_bTerminated = false;
@@ -52,6 +55,7 @@ namespace Dallerex.DesktopSqlCe
 
         public override void Rollback()
         {
+            m_db.Select();
             m_pipe.Write(CommandCode.Rollback);
             this.HandleReturn();
             // Set only after the device confirms, so a failed rollback leaves the transaction
@@ -61,6 +65,7 @@ namespace Dallerex.DesktopSqlCe
 
         public override void Commit()
         {
+            m_db.Select();
 			m_pipe.Write(CommandCode.Commit);
             this.HandleReturn();
             this.m_bTerminated = true;
