@@ -153,8 +153,7 @@ namespace Dallerex.Tests
 				Assert.Equal(2 * n, reader.GetValue(2));
 			}
 			Assert.Equal(3, n);
-			if (mode != SqlCeDataReaderMode.Buffered)
-				Assert.False(reader.Read());
+			Assert.False(reader.Read());
 			reader.Close();
 		}
 

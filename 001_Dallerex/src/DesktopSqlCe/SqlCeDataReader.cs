@@ -170,6 +170,8 @@ namespace Dallerex.DesktopSqlCe
 
 					case SqlCeDataReaderMode.Buffered:
 					{
+						// Past the end (m_iRow -1) Read stays false.
+						bResult = false;
 						if (m_iRow != -1)
 						{
 							if (m_iRow < m_dataTable.Rows.Count)
