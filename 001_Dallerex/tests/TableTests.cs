@@ -166,5 +166,19 @@ namespace Dallerex.Tests
 			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM Tgt", conn).ExecuteScalar());
 			Assert.Equal(0, db.GetPipe().MessageCount);
 		}
+
+		[Fact]
+		public void BatchInsertCopiesTheRowsOfATableOrCommandRowset()
+		{
+			SqlCeDatabase db = NewDatabase("CREATE TABLE Src (Id int, Name nvarchar(20))",
+				"INSERT INTO Src VALUES (1, 'a')", "INSERT INTO Src VALUES (2, 'b')", "CREATE TABLE Tgt (Id int, Name nvarchar(20))");
+			SqlCeConnection conn = new SqlCeConnection(db);
+			SqlCeBatchInsert batch = new SqlCeBatchInsert(db);
+			batch.Open("Tgt");
+			batch.Execute(new SqlCeTable(db, "Src").Open());
+			batch.Execute(new SqlCeCommand("SELECT Id, Name FROM Src", conn).ExecuteReader().Rowset);
+			batch.Close();
+			Assert.Equal(4, new SqlCeCommand("SELECT COUNT(*) FROM Tgt JOIN Src ON Tgt.Id = Src.Id AND Tgt.Name = Src.Name", conn).ExecuteScalar());
+		}
 	}
 }

@@ -251,9 +251,7 @@ namespace Dallerex.DesktopSqlCe
         /// <param name="rowsetSrc">Source of the rows to insert</param>
         public void Execute(IRowset rowsetSrc)
         {
-            int     nCols = rowsetSrc.ColumnCount;
             int     iRows = 0;
-            object[] rowData = new object[nCols];
             bool    bMove;
 
             bool        bContinue = true;
@@ -268,9 +266,6 @@ namespace Dallerex.DesktopSqlCe
             {
                 exception = null;
 
-                // Grab row data.
-                rowsetSrc.GetValues(rowData);
-
                 m_rowset.PrepareRow(); // Select INSERT
                 for(int iCol = 1; iCol < m_nColumns; iCol++)
                 {
@@ -279,8 +274,8 @@ namespace Dallerex.DesktopSqlCe
                     {
                         // This can be expensive as we have to reconstruct the values to set, maybe
                         // we should do this in reverse where we set in the native CE format.
-
-                        m_rowset.SetValue(iCol, rowData[mapCol]);
+                        // Source field mapCol is ordinal mapCol + 1: ordinals count from 1, 0 being the bookmark.
+                        m_rowset.SetValue(iCol, rowsetSrc.GetValue(mapCol + 1));
                     }
                 }
                 if(m_rowset.Insert() == false)
