@@ -119,14 +119,18 @@ namespace Dallerex.Tests
 		[Fact]
 		public void TableAdapterWritesThroughAndReadsBackTheDeviceValues()
 		{
-			SqlCeDatabase db = NewDatabase("CREATE TABLE Item (Id int NOT NULL PRIMARY KEY, Name nvarchar(20), Status nchar(1) DEFAULT 'N')",
+			SqlCeDatabase db = NewDatabase("CREATE TABLE Kind (Code nchar(1) NOT NULL PRIMARY KEY)", "INSERT INTO Kind VALUES ('N')",
+				"CREATE TABLE Item (Id int NOT NULL PRIMARY KEY, Name nvarchar(20), Status nchar(1) DEFAULT 'N', "
+				+ "CONSTRAINT FK_Item_Kind FOREIGN KEY (Status) REFERENCES Kind (Code))",
 				"INSERT INTO Item (Id, Name) VALUES (1, 'first')");
-			SqlCeTableAdapter adapter = new SqlCeTableAdapter(db, "Item");
+			SqlCeTable item = new SqlCeTable(db, "Item");
+			SqlCeTableAdapter adapter = new SqlCeTableAdapter(item);
 			adapter.UpdateMode = SqlCeTableAdapterUpdateMode.WriteThrough;
 			System.Data.DataTable t = new System.Data.DataTable("Item");
 			adapter.Fill(t);
 			Assert.Equal(1, t.Rows.Count);
 			Assert.Equal("N", t.Rows[0]["Status"]);
+			Assert.Equal("Code", item.ForeignKeys["FK_Item_Kind"].PKColumns[0].Name);
 
 			System.Data.DataRow added = t.NewRow();
 			added["Id"] = 2;

@@ -42,9 +42,14 @@ namespace Dallerex.DesktopSqlCe
             // Table name and FK name are swapped, it's an error in SQL CE
             if(db.Tables.Contains(strPKTable) == true)
             {
-                // RefTable stays null when the referenced table is not in db.Tables.
-                // GetCreateCommand needs it to be set.
                 m_tablePk = db.Tables[strPKTable];
+            }
+            else
+            {
+                // Added to db.Tables so that keys loaded later (a cycle, or a key on itself)
+                // find it there rather than loading it again.
+                m_tablePk = new SqlCeTable(db, strPKTable);
+                db.Tables.Add(m_tablePk);
             }
 		}
 
