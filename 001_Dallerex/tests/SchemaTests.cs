@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Threading;
 using Dallerex.DesktopSqlCe;
 using Xunit;
 
@@ -185,6 +186,25 @@ namespace Dallerex.Tests
 			SqlCeException x = Assert.Throws<SqlCeException>(() => copy.Copy(db.GetPipe()));
 			Assert.Contains("Missing", x.Message);
 			Assert.Equal(new[] { TableCopyStatus.Progress, TableCopyStatus.Error }, seen.ToArray());
+		}
+
+		[Fact]
+		public void BackgroundCopyReportsTheFailureThroughProgress()
+		{
+			SqlCeDatabase db = NewDatabase(NewFile());
+			SqlCeTableCopy copy = new SqlCeTableCopy();
+			copy.SourceName = "Orders";
+			copy.TargetName = "Missing";
+			copy.MapColumn("Amount", "Amount");
+			ManualResetEvent failed = new ManualResetEvent(false);
+			copy.Progress += (s, e) => { if (e.Status == TableCopyStatus.Error) failed.Set(); };
+			copy.BeginCopy(db.GetPipe());
+			Assert.True(failed.WaitOne(5000));
+			// the worker takes the device's error after the event; before the mend it threw it there,
+			// which ended this process
+			Assert.True(SpinWait.SpinUntil(() => m_pipe.ErrorCount == 0, 5000));
+			Thread.Sleep(200);
+			Assert.Throws<SqlCeException>(() => copy.Copy(db.GetPipe()));
 		}
 
 		[Fact]

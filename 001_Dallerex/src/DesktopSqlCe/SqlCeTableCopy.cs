@@ -105,8 +105,9 @@ namespace Dallerex.DesktopSqlCe
 		/// </summary>
 		public void BeginCopy(Pipe pipe)
 		{
-			// start the watch thread on the other end of the same pipe
-			ThreadStart ts = new ThreadStart(this.CopyThread);
+			// start the watch thread on the other end of the same pipe; a device failure there
+			// reaches the caller only as the Progress event with TableCopyStatus.Error
+			ThreadStart ts = delegate { try { CopyThread(); } catch (SqlCeException) { } };
 			// The thread is created first but only started after the engine accepted the transfer,
 			// so a failed request throws without leaving a thread running.
 			Thread	th = new Thread(ts);
@@ -165,8 +166,8 @@ namespace Dallerex.DesktopSqlCe
 								Progress(this, new SqlCeTableCopyEventArgs(TableCopyStatus.Error));
 							}
 							// The Error event is raised before the throw so listeners learn of the
-							// failure even though the exception stays on this thread. With no
-							// queued error nothing is thrown and the loop just ends.
+							// failure; BeginCopy's thread drops the exception, Copy throws it. With
+							// no queued error nothing is thrown and the loop just ends.
 							ThrowException();
 							break;
 						
