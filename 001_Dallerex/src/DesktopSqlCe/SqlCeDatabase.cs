@@ -7,10 +7,6 @@ using Dallerex.Data;
 
 namespace Dallerex.DesktopSqlCe
 {
-	/// <summary>
-	/// One database on the device, reached over a pipe that may serve several databases. m_iIndex
-	/// is -1 while closed; otherwise it is the server index selected before pipe commands.
-	/// </summary>
 	public delegate void SqlCeDatabaseClosedEventHandler(object sender, EventArgs e);
 
 	public enum SqlCeEncryptionMode
@@ -46,6 +42,10 @@ namespace Dallerex.DesktopSqlCe
 		SqlCe35 = 0x0305
 	}
 
+	/// <summary>
+	/// One database on the device, reached over a pipe that may serve several databases. m_iIndex
+	/// is -1 while closed; otherwise it is the server index selected before pipe commands.
+	/// </summary>
 	public class SqlCeDatabase : DbDatabase, IDisposable
 	{
 		protected Pipe m_pipe;
