@@ -153,8 +153,7 @@ namespace Dallerex.Tests
 				Assert.Equal(2 * n, reader.GetValue(2));
 			}
 			Assert.Equal(3, n);
-			if (mode != SqlCeDataReaderMode.Buffered)
-				Assert.False(reader.Read());
+			Assert.False(reader.Read());
 			reader.Close();
 		}
 
@@ -229,6 +228,28 @@ namespace Dallerex.Tests
 			tx.Commit();
 			Assert.Throws<SqlCeException>(() => tx.Commit());
 			Assert.Equal(1, new SqlCeCommand("SELECT COUNT(*) FROM X", conn).ExecuteScalar());
+		}
+
+		[Fact]
+		public void TwoDatabasesOnOnePipeKeepTheirOwnTablesAndTransactions()
+		{
+			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int)");
+			SqlCeDatabase db2 = new SqlCeDatabase(conn1.Pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
+			Assert.True(db2.Create(false));
+			SqlCeConnection conn2 = new SqlCeConnection(db2);
+			new SqlCeCommand("CREATE TABLE Two (Id int)", conn2).ExecuteNonQuery();
+			Assert.Equal(new[] { "One" }, conn1.SqlCeDatabase.GetTableNames());
+
+			new SqlCeCommand("INSERT INTO Two VALUES (1)", conn2).ExecuteNonQuery();
+			SqlCeTransaction tx = conn1.BeginTransaction();
+			new SqlCeCommand("INSERT INTO One VALUES (1)", conn1).ExecuteNonQuery();
+			tx.Rollback();
+			tx = conn1.BeginTransaction();
+			new SqlCeCommand("INSERT INTO One VALUES (2)", conn1).ExecuteNonQuery();
+			new SqlCeCommand("INSERT INTO Two VALUES (2)", conn2).ExecuteNonQuery();
+			tx.Commit();
+			Assert.Equal(2, new SqlCeCommand("SELECT SUM(Id) FROM One", conn1).ExecuteScalar());
+			Assert.Equal(3, new SqlCeCommand("SELECT SUM(Id) FROM Two", conn2).ExecuteScalar());
 		}
 
 		[Fact]
