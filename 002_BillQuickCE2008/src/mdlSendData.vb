@@ -286,7 +286,7 @@ Module mdlSendData
                 cmdCE = Nothing
                 While readerLocal.Read()
                     sqlWork = "INSERT INTO Project (ProjectID, ProjectName) VALUES ("
-                    sqlWork += "'" & gf_CleanString(readerLocal("ProjectID")) & "',' "
+                    sqlWork += "'" & gf_CleanString(readerLocal("ProjectID")) & "','"
                     sqlWork += "" & gf_CleanString(readerLocal("ProjectName")) & "');"
                     cmdCE = New Dallerex.DesktopSqlCe.SqlCeCommand
                     cmdCE.Connection = m_cnGlobal

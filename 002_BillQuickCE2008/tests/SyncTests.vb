@@ -200,7 +200,7 @@ Public Class SyncTests
         Return "Activity: " & gf_Rows("SELECT ActivityID, ActivityDescription, ActivityBillable, AC_MinHours FROM Activity ORDER BY 1", True) & vbLf &
                "Expense: " & gf_Rows("SELECT ExpID, ExpenseDescription, ExpenseBillable, Cost FROM Expense ORDER BY 1", True) & vbLf &
                "Employee: " & gf_Rows("SELECT EmployeeID, EmpName, EmpCostRate, EmpBillRate, IsSub, OverHeadFactor FROM Employee ORDER BY 1", True) & vbLf &
-               "Project: " & gf_Rows("SELECT ProjectID, trim(ProjectName) FROM Project ORDER BY 1", True)
+               "Project: " & gf_Rows("SELECT ProjectID, ProjectName FROM Project ORDER BY 1", True)
     End Function
 
     <Fact>
