@@ -62,7 +62,7 @@ Module mdlSendData
                     sqlWork &= "'" & gf_CleanString(readerLocal("ActivityID")) & "', "
                     sqlWork &= "'" & gf_CleanString(readerLocal("ActivityDescription")) & "', "
                     sqlWork += "'" & gf_CleanString(readerLocal("ActivityBillable")) & "', "
-                    sqlWork += "" & readerLocal("AC_MinHours") & ");"
+                    sqlWork += "" & IIf(IsDBNull(readerLocal("AC_MinHours")) = True, 0, readerLocal("AC_MinHours")) & ");"
 
                     cmdCE = New Dallerex.DesktopSqlCe.SqlCeCommand
                     cmdCE.CommandText = sqlWork

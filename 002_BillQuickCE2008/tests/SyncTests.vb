@@ -18,7 +18,7 @@ Public Class SyncTests
 
     ' A company with two users (EMP1 with the password "pw"), projects that the rules accept (P1,
     ' P3 with fee schedules) and reject (P2 completed, P4 over its contract limit), taxed activities
-    ' and expenses, and groups for the Filters tab.
+    ' and expenses (A4 with no minimum hours), and groups for the Filters tab.
     Private Const DESKTOP_ROWS As String =
         "INSERT INTO WebUsers VALUES ('EMP1', 'ENT');" &
         "INSERT INTO Employee (EmployeeID, EmpFName, EmpMI, EmpLName, IsSub, Status, EmpBillRate, EmpCostRate, OverHeadFactor) VALUES" &
@@ -31,7 +31,7 @@ Public Class SyncTests
         " ('P3', 'Road', 'Active', 'EMP1', 0, 0, 0, 0, 'FS1', 'FSE1'), ('P4', 'Dam', 'Active', 'EMP2', 1, 1000, 900, 200, NULL, NULL);" &
         "INSERT INTO ProjectGroup VALUES ('PG1', 'Roads'); INSERT INTO ProjectGroupDetail VALUES ('PG1', 'P3');" &
         "INSERT INTO Activity (ActivityID, ActivityDescription, ActivityBillable, AC_MinHours, isInActive, Tax1_Rate) VALUES" &
-        " ('A1', 'Survey', 1, 1, 0, 5), ('A2', 'Drafting', 0, 0.5, 0, 0), ('A3', 'Old', 1, 0, 1, 0);" &
+        " ('A1', 'Survey', 1, 1, 0, 5), ('A2', 'Drafting', 0, 0.5, 0, 0), ('A3', 'Old', 1, 0, 1, 0), ('A4', 'Filing', 0, NULL, 0, 0);" &
         "INSERT INTO ActivityGroup VALUES ('AG1', 'Office'); INSERT INTO ActivityGroupDetail VALUES ('AG1', 'A2');" &
         "INSERT INTO FeeScheduleDetail (FSID, ActivityID, EmployeeID, FSBillRate, FSCostRate, FSOTMulti) VALUES ('FS1', 'A2', 'EMP1', 150, 60, 1.5);" &
         "INSERT INTO Expense (ExpID, ExpDescription, ExpBillable, ExpCost, isInActive, Tax1_Rate, ExpMarkup, IsProduct) VALUES" &
@@ -230,7 +230,7 @@ Public Class SyncTests
                 f.optGroupEmp.Checked = True : f.cmbEmpGPFrom.Text = "EG1" : f.cmbEmpGPTo.Text = "EG1"
                 f.optAllProject.Checked = True : f.chkPMOnly.Checked = False : f.chkInActProj.Checked = True
             End Sub, pb_Security:=False))
-        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5" & vbLf &
+        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5 / A4|Filing|False|0" & vbLf &
                      "Expense: X1|Mileage|True|0.5" & vbLf &
                      "Employee: EMP2|Bob  Dunn|35|90|True|1" & vbLf &
                      "Project: P1|Bridge / P2|Tower / P3|Road / P4|Dam", fp_DeviceLists())
