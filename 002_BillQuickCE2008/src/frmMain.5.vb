@@ -280,8 +280,7 @@ Partial Public Class frmMain
 
             With dsGeneral.Tables("Activity")
                 If Not IsDBNull(.Rows(0)("AC_MinHours")) Then
-                    ' A null or zero minimum leaves fd_AC_MinHours at whatever it held before; it
-                    ' is not reset here.
+                    ' A null or zero minimum leaves fd_AC_MinHours at the 0 each entry starts with.
                     If .Rows(0)("AC_MinHours") <> 0 Then fd_AC_MinHours = .Rows(0)("AC_MinHours")
                 End If
                 fd_Tax1_Rate = "0"

@@ -39,7 +39,7 @@ Partial Public Class frmMain
         If dsGeneral.Tables("Activity1").Rows.Count > 0 Then
             With dsGeneral.Tables("Activity1")
                 ' fd_AC_MinHours is only overwritten by a non-zero value; a null or zero minimum
-                ' keeps the previous activity's value.
+                ' leaves the 0 that each entry starts with.
                 If Not IsDBNull(.Rows(0).Item("AC_MinHours")) Then
                     If .Rows(0).Item("AC_MinHours") <> 0 Then
                         fd_AC_MinHours = .Rows(0).Item("AC_MinHours")

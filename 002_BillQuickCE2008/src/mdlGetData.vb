@@ -101,9 +101,6 @@ Module mdlGetData
             options = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or(TimeEntry.TESendStatus)<>'1');"
         End If
 
-        ' Starting at 0, the minimum-hours clamp below leaves any non-negative hours unchanged
-        ' unless the value is raised during the run.
-        objMain.fd_AC_MinHours = 0
         m_adapter = New SqlCeDataAdapter(options, m_cnGlobal)
         If l_ds.Tables("TETableDevice") IsNot Nothing Then
             l_ds.Tables("TETableDevice").Clear() 'Throw Away old info
@@ -143,6 +140,8 @@ Module mdlGetData
 
                 l_sFilter = ""
                 For l_iRec = 0 To l_ds.Tables("TETableDevice").Rows.Count - 1 'Before we import the record into the access db we must validate the data
+                    ' Each entry starts with no minimum (0, no clamp below) until its activity's lookup sets one.
+                    objMain.fd_AC_MinHours = 0
                     ' With chkValidateTE unchecked, no record is rejected here, so only the
                     ' project rules can still reject one.
                     If objMain.chkValidateTE.CheckState = System.Windows.Forms.CheckState.Checked Then

@@ -141,7 +141,8 @@ Public Class SyncTests
             " (5, 'EMP1', 'P1', 'ZZ', 'Unknown', 'Bridge', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
             " (6, 'EMP2', 'P1', 'A1', 'Not mine', 'Bridge', '90', '35', '1', '1', NULL, NULL, NULL, 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
             " (7, 'EMP1', 'P1', 'A1', 'Sent', 'Bridge', '100', '40', '3', '3', NULL, NULL, '1', 0, 1, 0, 0, 0, NULL, '12/13/2026')," &
-            " (8, 'EMP1', 'P3', 'A2', 'Night', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026');")
+            " (8, 'EMP1', 'P3', 'A2', 'Night', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026')," &
+            " (9, 'EMP1', 'P1', 'A4', 'Short', 'Bridge', '100', '40', '0.2', '0.2', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026');")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
@@ -155,13 +156,14 @@ Public Class SyncTests
 
         Assert.Empty(ls_Boxes)
         ' 1: hours rounded up to the quarter, taxed by its activity; 3: rates from the fee schedule,
-        ' 8 (overtime) times its overtime multiplier
+        ' 8 (overtime) times its overtime multiplier; 9 keeps its hours, its activity having no minimum
         Assert.Equal("EMP1|P1|A1|Survey east|12/14/2026 00:00:00|True|7.25|7.25|40|100|Site visit|True|5|True|False|True|480|906|False / " &
+                     "EMP1|P1|A4|Short|12/15/2026 00:00:00|True|0.25|0.25|40|100||False|0|False|False|True|||False / " &
                      "EMP1|P3|A2|Plans|12/15/2026 00:00:00|True|2|2|60|150||False|0|False|False|True|||False / " &
                      "EMP1|P3|A2|Night|12/15/2026 00:00:00|True|1|1|90|225||False|0|False|False|True|||True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
-                             " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime, TEOT FROM TimeEntry ORDER BY ProjectID, TEOT"))
-        Assert.Equal("3", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
+                             " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime, TEOT FROM TimeEntry ORDER BY ProjectID, TEOT, ActivityID"))
+        Assert.Equal("4", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
         ' rejected by the rules (2 completed, 4 over its limit) and the check (5); 6 is another user's
         Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID", True))
     End Sub
