@@ -558,7 +558,7 @@ gTETaxes:
                         l_sFilter = "SELECT COUNT(*) FROM EMPLOYEE WHERE EmployeeID ='" & Replace(l_ds.Tables("ELTableDevice").Rows(l_iRec)("EmployeeID") & "", "'", "''") & "'"
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
-                        If l_obj Is Nothing Or IsDBNull(l_obj) Then
+                        If l_obj = 0 Then
                             l_fVT = True
                         End If
 
@@ -566,7 +566,7 @@ gTETaxes:
                         l_sFilter = "SELECT COUNT(*) FROM Project WHERE ProjectID ='" & Replace(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ProjectID") & "", "'", "''") & "'"
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
-                        If l_obj Is Nothing Or IsDBNull(l_obj) Then
+                        If l_obj = 0 Then
                             l_fVT = True
                         End If
 
@@ -575,7 +575,7 @@ gTETaxes:
                         l_sFilter = "SELECT COUNT(*) FROM Expense WHERE ExpID ='" & Replace(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ExpID") & "", "'", "''") & "'"
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
-                        If l_obj Is Nothing Or IsDBNull(l_obj) Then
+                        If l_obj = 0 Then
                             l_fVT = True
                         End If
 

@@ -176,12 +176,14 @@ Public Class SyncTests
             " (1, 'EMP1', 'P1', 'X1', 'Miles', 'Bridge', '20', '20', '3', 1, NULL, 0, 1, 0, 0, 'Trip', '12/14/2026')," &
             " (2, 'EMP1', 'P2', 'X1', 'Late', 'Tower', '20', '20', '1', 1, '0', 0, 1, 0, 0, NULL, '12/14/2026')," &
             " (3, 'EMP1', 'P3', 'X2', 'Meals', 'Road', '25', '50', '2', 0, '0', 0, 1, 0, 0, NULL, '12/15/2026')," &
-            " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+            " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (5, 'EMP1', 'P1', 'MILAGE', 'Typo', 'Bridge', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (6, 'EMP1', 'P9', 'X1', 'Gone', 'Pier', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
                 gp_Steps(f, False, True, False)
-                f.chkValidateTE.Checked = False
+                f.chkValidateTE.Checked = True
                 f.chkUseRules.Checked = True
                 f.chkDeleteEXp.Checked = False
             End Sub)
@@ -193,8 +195,8 @@ Public Class SyncTests
                      "EMP1|P3|X2|Meals|12/15/2026 00:00:00|True|30|72|2||False|False|0|20|False|True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ExpID, ELDescription, ELDate, ELBillable, ELcost, ELChgAmt, ELUnits," &
                              " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID"))
-        ' sent ones marked '1', the rejected one (2, completed project) 'F'; another user's stays unsent
-        Assert.Equal("1|1 / 2|F / 3|1 / 4|", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
+        ' sent ones marked '1', the rejected ones (2, completed project; 5, 6 unknown expense, project) 'F'; another user's stays unsent
+        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
     End Sub
 
     ''' <summary>The device's master tables after a sync, one "table: rows" line each.</summary>
