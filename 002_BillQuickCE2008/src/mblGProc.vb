@@ -503,7 +503,7 @@ ChkNewRelease:
         Minor = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).FileMinorPart
         build = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location).FileBuildPart
 
-        If CInt(webMajor) >= CInt(Major) And CInt(webMinor) >= CInt(Minor) And CInt(webBuild) > CInt(build) Then
+        If New Version(CInt(webMajor), CInt(webMinor), CInt(webBuild)) > New Version(CInt(Major), CInt(Minor), CInt(build)) Then
             'There is a newer release therfore inform the users
             If RunUpdate <> "1" Then
                 'display the update form
