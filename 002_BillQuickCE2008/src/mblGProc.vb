@@ -517,7 +517,7 @@ ChkNewRelease:
                     strLogs = strLogs & "\viewkind4\uc1\pard\b\fs24 There is a free update available for BillQuick CE 2008. \b0\fs20 We recommend "
                     strLogs = strLogs & "that you download it now. Updates are provided to you via Internet by BRINOMEX Software Inc., "
                     strLogs = strLogs & "based on the most requested features and known problems.\par"
-                    strLogs = strLogs & "\par"
+                    strLogs = strLogs & "\par "
                     strLogs = strLogs & "Your Current Version is\b\fs24  \fs20 " & strCurrentVersion & "\par"
                     strLogs = strLogs & "\fs24 Upgrade Version available = " & strNewVersion & "\b0\i\f1\par"
                     strLogs = strLogs & "\b\i0\f0\par"

@@ -91,7 +91,7 @@ Public Class UpdateAndDeviceScreensTests
                 l_Files("/UserService/BQCE2008Updates.txt") = gf_UpdateList(New Version(l_Version.Major, l_Version.Minor + 1, 0))
                 gp_GetUpdates(True)
                 Dim lfrm_Update As frmUpdate = Application.OpenForms.OfType(Of frmUpdate)().Single()
-                Assert.Contains("Upgrade Version available = " & l_Version.Major & "." & (l_Version.Minor + 1) & ".0", lfrm_Update.txtMessage.Text)
+                Assert.Contains("Your Current Version is " & l_Version.ToString(3) & vbLf & "Upgrade Version available = " & l_Version.Major & "." & (l_Version.Minor + 1) & ".0", lfrm_Update.txtMessage.Text)
                 lfrm_Update.cmdDownload.PerformClick()
             End Sub)
         l_Server.Stop()
