@@ -18,7 +18,7 @@ Public Class SyncTests
 
     ' A company with two users (EMP1 with the password "pw"), projects that the rules accept (P1,
     ' P3 with fee schedules) and reject (P2 completed, P4 over its contract limit), taxed activities
-    ' and expenses, and groups for the Filters tab.
+    ' and expenses (A4 with no minimum hours), and groups for the Filters tab.
     Private Const DESKTOP_ROWS As String =
         "INSERT INTO WebUsers VALUES ('EMP1', 'ENT');" &
         "INSERT INTO Employee (EmployeeID, EmpFName, EmpMI, EmpLName, IsSub, Status, EmpBillRate, EmpCostRate, OverHeadFactor) VALUES" &
@@ -31,7 +31,7 @@ Public Class SyncTests
         " ('P3', 'Road', 'Active', 'EMP1', 0, 0, 0, 0, 'FS1', 'FSE1'), ('P4', 'Dam', 'Active', 'EMP2', 1, 1000, 900, 200, NULL, NULL);" &
         "INSERT INTO ProjectGroup VALUES ('PG1', 'Roads'); INSERT INTO ProjectGroupDetail VALUES ('PG1', 'P3');" &
         "INSERT INTO Activity (ActivityID, ActivityDescription, ActivityBillable, AC_MinHours, isInActive, Tax1_Rate) VALUES" &
-        " ('A1', 'Survey', 1, 1, 0, 5), ('A2', 'Drafting', 0, 0.5, 0, 0), ('A3', 'Old', 1, 0, 1, 0);" &
+        " ('A1', 'Survey', 1, 1, 0, 5), ('A2', 'Drafting', 0, 0.5, 0, 0), ('A3', 'Old', 1, 0, 1, 0), ('A4', 'Filing', 0, NULL, 0, 0);" &
         "INSERT INTO ActivityGroup VALUES ('AG1', 'Office'); INSERT INTO ActivityGroupDetail VALUES ('AG1', 'A2');" &
         "INSERT INTO FeeScheduleDetail (FSID, ActivityID, EmployeeID, FSBillRate, FSCostRate, FSOTMulti) VALUES ('FS1', 'A2', 'EMP1', 150, 60, 1.5);" &
         "INSERT INTO Expense (ExpID, ExpDescription, ExpBillable, ExpCost, isInActive, Tax1_Rate, ExpMarkup, IsProduct) VALUES" &
@@ -141,7 +141,8 @@ Public Class SyncTests
             " (5, 'EMP1', 'P1', 'ZZ', 'Unknown', 'Bridge', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
             " (6, 'EMP2', 'P1', 'A1', 'Not mine', 'Bridge', '90', '35', '1', '1', NULL, NULL, NULL, 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
             " (7, 'EMP1', 'P1', 'A1', 'Sent', 'Bridge', '100', '40', '3', '3', NULL, NULL, '1', 0, 1, 0, 0, 0, NULL, '12/13/2026')," &
-            " (8, 'EMP1', 'P3', 'A2', 'Night', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026');")
+            " (8, 'EMP1', 'P3', 'A2', 'Night', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026')," &
+            " (9, 'EMP1', 'P1', 'A4', 'Short', 'Bridge', '100', '40', '0.2', '0.2', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026');")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
@@ -155,13 +156,14 @@ Public Class SyncTests
 
         Assert.Empty(ls_Boxes)
         ' 1: hours rounded up to the quarter, taxed by its activity; 3: rates from the fee schedule,
-        ' 8 (overtime) times its overtime multiplier
+        ' 8 (overtime) times its overtime multiplier; 9 keeps its hours, its activity having no minimum
         Assert.Equal("EMP1|P1|A1|Survey east|12/14/2026 00:00:00|True|7.25|7.25|40|100|Site visit|True|5|True|False|True|480|906|False / " &
+                     "EMP1|P1|A4|Short|12/15/2026 00:00:00|True|0.25|0.25|40|100||False|0|False|False|True|||False / " &
                      "EMP1|P3|A2|Plans|12/15/2026 00:00:00|True|2|2|60|150||False|0|False|False|True|||False / " &
                      "EMP1|P3|A2|Night|12/15/2026 00:00:00|True|1|1|90|225||False|0|False|False|True|||True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
-                             " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime, TEOT FROM TimeEntry ORDER BY ProjectID, TEOT"))
-        Assert.Equal("3", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
+                             " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime, TEOT FROM TimeEntry ORDER BY ProjectID, TEOT, ActivityID"))
+        Assert.Equal("4", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
         ' rejected by the rules (2 completed, 4 over its limit) and the check (5); 6 is another user's
         Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID", True))
     End Sub
@@ -174,12 +176,14 @@ Public Class SyncTests
             " (1, 'EMP1', 'P1', 'X1', 'Miles', 'Bridge', '20', '20', '3', 1, NULL, 0, 1, 0, 0, 'Trip', '12/14/2026')," &
             " (2, 'EMP1', 'P2', 'X1', 'Late', 'Tower', '20', '20', '1', 1, '0', 0, 1, 0, 0, NULL, '12/14/2026')," &
             " (3, 'EMP1', 'P3', 'X2', 'Meals', 'Road', '25', '50', '2', 0, '0', 0, 1, 0, 0, NULL, '12/15/2026')," &
-            " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+            " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (5, 'EMP1', 'P1', 'MILAGE', 'Typo', 'Bridge', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (6, 'EMP1', 'P9', 'X1', 'Gone', 'Pier', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
                 gp_Steps(f, False, True, False)
-                f.chkValidateTE.Checked = False
+                f.chkValidateTE.Checked = True
                 f.chkUseRules.Checked = True
                 f.chkDeleteEXp.Checked = False
             End Sub)
@@ -191,8 +195,8 @@ Public Class SyncTests
                      "EMP1|P3|X2|Meals|12/15/2026 00:00:00|True|30|72|2||False|False|0|20|False|True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ExpID, ELDescription, ELDate, ELBillable, ELcost, ELChgAmt, ELUnits," &
                              " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID"))
-        ' sent ones marked '1', the rejected one (2, completed project) 'F'; another user's stays unsent
-        Assert.Equal("1|1 / 2|F / 3|1 / 4|", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
+        ' sent ones marked '1', the rejected ones (2, completed project; 5, 6 unknown expense, project) 'F'; another user's stays unsent
+        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
     End Sub
 
     ''' <summary>The device's master tables after a sync, one "table: rows" line each.</summary>
@@ -200,7 +204,7 @@ Public Class SyncTests
         Return "Activity: " & gf_Rows("SELECT ActivityID, ActivityDescription, ActivityBillable, AC_MinHours FROM Activity ORDER BY 1", True) & vbLf &
                "Expense: " & gf_Rows("SELECT ExpID, ExpenseDescription, ExpenseBillable, Cost FROM Expense ORDER BY 1", True) & vbLf &
                "Employee: " & gf_Rows("SELECT EmployeeID, EmpName, EmpCostRate, EmpBillRate, IsSub, OverHeadFactor FROM Employee ORDER BY 1", True) & vbLf &
-               "Project: " & gf_Rows("SELECT ProjectID, trim(ProjectName) FROM Project ORDER BY 1", True)
+               "Project: " & gf_Rows("SELECT ProjectID, ProjectName FROM Project ORDER BY 1", True)
     End Function
 
     <Fact>
@@ -230,7 +234,7 @@ Public Class SyncTests
                 f.optGroupEmp.Checked = True : f.cmbEmpGPFrom.Text = "EG1" : f.cmbEmpGPTo.Text = "EG1"
                 f.optAllProject.Checked = True : f.chkPMOnly.Checked = False : f.chkInActProj.Checked = True
             End Sub, pb_Security:=False))
-        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5" & vbLf &
+        Assert.Equal("Activity: A1|Survey|True|1 / A2|Drafting|False|0.5 / A4|Filing|False|0" & vbLf &
                      "Expense: X1|Mileage|True|0.5" & vbLf &
                      "Employee: EMP2|Bob  Dunn|35|90|True|1" & vbLf &
                      "Project: P1|Bridge / P2|Tower / P3|Road / P4|Dam", fp_DeviceLists())
