@@ -17,9 +17,27 @@ namespace Dallerex.Tests
 		[InlineData("binary()", false)]
 		[InlineData("uniqueidentifier", true)]
 		[InlineData("varchar(10)", false)]
+		[InlineData("numeric(5,0)", true)]
 		public void SqlTypeNamesAreCheckedAfterNormalizing(string name, bool valid)
 		{
 			Assert.Equal(valid, SqlCeColumnType.IsValidSqlTypeName(name));
+		}
+
+		[Fact]
+		public void ColumnTypesReadBackAsTheyWereSet()
+		{
+			DbColumnType type = new DbColumnType();
+			type.SqlDbType = System.Data.SqlDbType.VarBinary;
+			Assert.Equal("varbinary", type.SqlTypeName);
+			Assert.Equal(1, type.NumArgs);
+			type.SqlDbType = System.Data.SqlDbType.NChar;
+			Assert.Equal("nchar", type.SqlTypeName);
+			type.SqlTypeName = "ntext";
+			type.SqlTypeName = "nchar";
+			Assert.Equal(System.Data.SqlDbType.NChar, type.SqlDbType);
+			type.SqlTypeName = "image";
+			type.SqlTypeName = "binary";
+			Assert.Equal(System.Data.SqlDbType.Binary, type.SqlDbType);
 		}
 
 		[Fact]

@@ -267,7 +267,6 @@ namespace Dallerex.Data
             break;
           case System.Data.SqlDbType.NChar:
             m_type = Dallerex.Data.OleDbType.WSTR;
-            m_bFixed = false;
             m_nArgs = 1;
             break;
           case System.Data.SqlDbType.NText:
@@ -295,7 +294,8 @@ namespace Dallerex.Data
             break;
           case System.Data.SqlDbType.VarBinary:
             m_type = Dallerex.Data.OleDbType.BYTES;
-            m_bLong = true;
+            m_bFixed = false;
+            m_nArgs = 1;
             break;
           // SqlDbType values without a provider equivalent throw. The message string is passed as
           // the parameter-name argument of ArgumentOutOfRangeException.
@@ -463,13 +463,15 @@ namespace Dallerex.Data
             throw new System.InvalidOperationException( "Cannot convert to SQL type name: " + m_type.ToString() );
         }
       }
-      // Matching ignores case, so "NVarChar" and "nvarchar" give the same result. Only NumArgs is
-      // reset before the switch; the long and fixed flags are set only by the cases that assign
-      // them. A null value throws NullReferenceException from ToLower.
+      // Matching ignores case, so "NVarChar" and "nvarchar" give the same result. Like the other
+      // setters, this resets the long, fixed and argument state before the switch. A null value
+      // throws NullReferenceException from ToLower.
       set
       {
         // ToLower uses the current culture.
         string strLower = value.ToLower();
+        m_bLong = false;
+        m_bFixed = true;
         m_nArgs = 0;
         switch ( strLower )
         {

@@ -107,8 +107,8 @@ namespace Dallerex.DesktopSqlCe
 				int		precArg;
 				int		scaleArg;
 
-				// Requires "(" before "," before ")", precision 1 to 38 and scale 1 to precision;
-				// for example "numeric(18,2)" passes and "numeric(5,0)" fails.
+				// Requires "(" before "," before ")", precision 1 to 38 and scale 0 to precision;
+				// for example "numeric(18,2)" and "numeric(5,0)" pass and "numeric(5,6)" fails.
 				nOpen = normalized.IndexOf( "(" );
 				nClose = normalized.IndexOf( ")" );
 				nComma = normalized.IndexOf( "," );
@@ -132,7 +132,7 @@ namespace Dallerex.DesktopSqlCe
 					{
 						if ( Int32.TryParse( betweenClose, out scaleArg ) )
 						{
-							if ( scaleArg > 0 && scaleArg <= precArg )
+							if ( scaleArg >= 0 && scaleArg <= precArg )
 							{
 								return true;
 							}
