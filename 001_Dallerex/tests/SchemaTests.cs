@@ -98,6 +98,9 @@ namespace Dallerex.Tests
 			Assert.Equal(10, orders.Columns["OrderId"].Seed);
 			Assert.Equal(2, orders.Columns["OrderId"].Increment);
 			Assert.Equal("money", orders.Columns["Amount"].Type.SqlTypeName);
+			System.Data.DataTable schema = new SqlCeSchemaTable(orders).DataTable;
+			Assert.Equal(true, schema.Rows[0]["IsAutoIncrement"]);
+			Assert.Equal(false, schema.Rows[2]["IsLong"]);
 			Assert.Equal(Collation.DESC, orders.Indexes["IX_Amount"].Columns[0].Collation);
 			SqlCeForeignKey fk = orders.ForeignKeys["FK_Orders_Customer"];
 			Assert.Equal("Customer", fk.RefTable.Name);

@@ -50,9 +50,9 @@ namespace Dallerex.DesktopSqlCe
 				row[9]	= col.Type.Type;				// DataType
 				row[10]	= col.IsNullable;				// AllowDBNull
 				row[11]	= col.Type.SqlDbType;			// ProviderType
-				row[12]	= col.Identity;					// IsAutoIncrement
-				row[13]	= col.IsRowVersion;				// IsRowVersion
-				row[14]	= col.IsLong;					// IsLong
+				row[15]	= col.Identity;					// IsAutoIncrement
+				row[16]	= col.IsRowVersion;				// IsRowVersion
+				row[17]	= col.IsLong;					// IsLong
 
 				m_dataTable.Rows.Add( row );
 			}
