@@ -86,7 +86,8 @@ namespace Dallerex.Tests
 			Assert.True(rs.MoveToBookmark(bm));
 			Assert.Equal("Di", rs.GetString("Name"));
 			rs.PrepareRow();
-			rs.SetValue(2, "D");
+			rs.SetValue(2, "Dx");
+			Assert.True(rs.SetColumnSize("Dept", 2));
 			Assert.True(rs.Update());
 			Assert.Equal("D", new SqlCeCommand("SELECT Dept FROM Emp WHERE Id = 5", new SqlCeConnection(db)).ExecuteScalar());
 
@@ -206,6 +207,13 @@ namespace Dallerex.Tests
 			batch.Execute(new SqlCeCommand("SELECT Id, Name FROM Src", conn).ExecuteReader().Rowset);
 			batch.Close();
 			Assert.Equal(4, new SqlCeCommand("SELECT COUNT(*) FROM Tgt JOIN Src ON Tgt.Id = Src.Id AND Tgt.Name = Src.Name", conn).ExecuteScalar());
+
+			SqlCeRowset rs = new SqlCeCommand("SELECT Id, Name FROM Src ORDER BY Id", conn).ExecuteReader().Rowset;
+			Assert.True(rs.MoveFirst());
+			object[] values = new object[2];
+			Assert.Equal(2, rs.GetValues(values));
+			Assert.Equal(new object[] { 1, "a" }, values);
+			rs.Close();
 		}
 	}
 }

@@ -1814,6 +1814,25 @@ BOOL SetColumnValueI(void *h, int ord, const unsigned char *d, int n)
 	return ok;
 }
 
+/* the byte length of a column's pending value: a shorter one cuts it, a longer one pads it with zeros */
+BOOL SetColumnLenN(void *h, const uint16_t *name, int n)
+{
+	dssce_lock();
+	Rowset *r = tbl_of(h);
+	int ord = r ? rs_ord_by_name(r, name) : -1;
+	int ok = r && ord >= 1 && ord < r->ncols && n >= 0;
+	if (ok) {
+		Val *v = &r->wbuf[ord];
+		v->d = realloc(v->d, n + 1);
+		if (n > v->len) memset(v->d + v->len, 0, n - v->len);
+		v->len = n;
+		v->null = 0;
+		r->wset[ord] = 1;
+	}
+	dssce_unlock();
+	return ok;
+}
+
 int SetColumnStatusI(void *h, int ord, int status)
 {
 	dssce_lock();

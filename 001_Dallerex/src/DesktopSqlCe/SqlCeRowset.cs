@@ -420,8 +420,7 @@ namespace Dallerex.DesktopSqlCe
 			COLUMNDATA rcData;
 			if(SqlCeApi.GetColumnDataN(m_pRowset, strColName, out rcData))
 			{
-				nSize = rcData.nLength;
-				return true;
+				return SqlCeApi.SetColumnLenN(m_pRowset, strColName, nSize);
 			}
 
 			return false;
@@ -449,7 +448,9 @@ namespace Dallerex.DesktopSqlCe
 			// Handles type conversion from common .NET types
 			// to SqlCe types
 
-			if(iColumn < 0 || iColumn >= m_rowsetInfo.nColumns)
+			// iColumn is an ordinal, as in GetValue: without a bookmark the first column is 1.
+			int nColumn = (HasBookmark)? 0 : 1;
+			if(iColumn < nColumn || iColumn - nColumn >= m_rowsetInfo.nColumns)
 				throw new ArgumentOutOfRangeException("iColumn", iColumn, "Column index out of range.");
 
 			// Both null and DBNull set status 3, the null status that IsNull checks. No value
@@ -462,7 +463,7 @@ namespace Dallerex.DesktopSqlCe
 				return;
 			}
 
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn];
+			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 
 			// The value is converted to the column's declared type before it is written.
@@ -640,10 +641,12 @@ namespace Dallerex.DesktopSqlCe
 			int nRetVal = 0;
 			
 			// Fills as many entries as both the array and the column count allow. A 3-slot array
-			// against 5 columns fills 3 and returns 3.
+			// against 5 columns fills 3 and returns 3. Entry iCol is the column at position iCol
+			// of Columns, whose ordinal is one more when there is no bookmark.
+			int nColumn = (HasBookmark)? 0 : 1;
 			for(iCol = 0; iCol < iMax && iCol < m_rowsetInfo.nColumns; iCol++)
 			{
-                values[iCol] = GetValue(iCol);
+                values[iCol] = GetValue(iCol + nColumn);
 				nRetVal++;
 			}
 
@@ -1027,8 +1030,9 @@ namespace Dallerex.DesktopSqlCe
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
+					// A time of day takes the date SQL Server gives a time alone, 1 January 1900.
 					return new DateTime(
-						0, 0, 0,
+						1900, 1, 1,
 						(int)BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
@@ -1064,7 +1068,7 @@ namespace Dallerex.DesktopSqlCe
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
 					return new SqlDateTime(
-						0, 0, 0,
+						1900, 1, 1,
 						(int)BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
@@ -1506,7 +1510,7 @@ namespace Dallerex.DesktopSqlCe
 							// Once a handler cancels, the short-circuit skips LoadDataRow. The
 							// rest of the current batch is still drained through GetNextRow, but
 							// those rows are not loaded.
-							bContinue = bContinue && LoadDataRow(dt, nRows, nRowCount);
+							bContinue = bContinue && LoadDataRow(dt, ++nRows, nRowCount);
 						}
 
 						// Another batch is requested only when the last batch came back full and
