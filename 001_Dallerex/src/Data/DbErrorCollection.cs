@@ -30,6 +30,8 @@ namespace Dallerex.Data
 				DbError[] errors = array as DbError[];
                 m_errors.CopyTo(errors, index);
 			}
+			else
+				((System.Collections.ICollection)m_errors).CopyTo(array, index);
 		}
 
 		#region ICollection Members
@@ -58,7 +60,7 @@ namespace Dallerex.Data
 		{
 			get
 			{
-				return null;
+				return this;
 			}
 		}
 

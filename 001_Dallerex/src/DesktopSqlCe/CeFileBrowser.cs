@@ -44,7 +44,7 @@ namespace Dallerex.DesktopSqlCe
 						m_arrFileInfo[ i ].m_strFileName = rec.strFileName;
 						m_arrFileInfo[ i ].m_dwAttr = rec.dwAttr;
 						m_arrFileInfo[ i ].m_dtLastWrite = DateTime.FromFileTime( rec.ftLastWrite );
-						m_arrFileInfo[ i ].m_ulFileSize = ( uint )( rec.dwFileSizeHi + rec.dwFileSizeLo );
+						m_arrFileInfo[ i ].m_ulFileSize = ( ( ulong )rec.dwFileSizeHi << 32 ) | rec.dwFileSizeLo;
 					}
 				}
 			}

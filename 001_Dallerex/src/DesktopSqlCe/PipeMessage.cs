@@ -104,10 +104,10 @@ namespace Dallerex.DesktopSqlCe
 		/// </summary>
 		public string ReadString()
 		{
-			// A zero or negative length yields an empty string and consumes only the 4-byte
-			// prefix.
+			// A zero or negative length, or one longer than the data left, yields an empty string
+			// and consumes only the 4-byte prefix.
 			int nLen = ReadInt32() ;
-			if( nLen > 0 )
+			if( nLen > 0 && nLen <= m_data.Length - m_iIndex )
 			{
 				string strValue = Encoding.Unicode.GetString( m_data, m_iIndex, nLen) ;
 				m_iIndex = SqlCeConvert.AddOffset(m_iIndex, nLen) ;

@@ -277,6 +277,8 @@ namespace Dallerex.DesktopSqlCe
 
 			iResult = SqlCeApi.SqlCeParamListSet( pipe.PipePtr, lpParamList );
 
+			SqlCeApi.SqlCeParamListDelete( lpParamList );
+
 			switch( iResult )
 			{
 				case -1:
@@ -289,8 +291,6 @@ namespace Dallerex.DesktopSqlCe
 				case -101:	// Pipe read timeout
 					throw new PipeException( "Time out waiting for reply from server." );
 			}
-
-			SqlCeApi.SqlCeParamListDelete( lpParamList );
 		}
 
 		/// <summary>
@@ -404,8 +404,10 @@ namespace Dallerex.DesktopSqlCe
 			{
 				HResult		hr = new HResult( rowReturn.HResult );
 
-				// An error occured -- throw a device error
-				throw SqlCeException.FromDevice( hr, pipe );
+				// An error occured -- throw a device error, once the rowset is closed
+				SqlCeException e = SqlCeException.FromDevice( hr, pipe );
+				rowReturn.Close();
+				throw e;
 			}
 
 			// Return the rowset...
@@ -491,11 +493,11 @@ namespace Dallerex.DesktopSqlCe
 					msg.ReadInt8();		// Scale
 					string	strName = msg.ReadString();
 
-					bool	bNull = ( (Flags & (uint) Dallerex.Data.ColumnFlags.IsFixedLength)  == 0 ? false : true );
+					bool	bFixed = ( (Flags & (uint) Dallerex.Data.ColumnFlags.IsFixedLength)  == 0 ? false : true );
 					bool	bLong = ( (Flags & (uint) Dallerex.Data.ColumnFlags.IsLong ) == 0 ? false : true );
 
-					// Get the SqlCeColumnType from the Ole Type and nullability...
-					SqlCeColumnType	type = new SqlCeColumnType( (Dallerex.Data.OleDbType) wType, bNull, bLong );
+					// Get the SqlCeColumnType from the Ole Type and the fixed-length and long flags...
+					SqlCeColumnType	type = new SqlCeColumnType( (Dallerex.Data.OleDbType) wType, bFixed, bLong );
 
 					SqlCeParameter		param = new SqlCeParameter( strName, type, ulParamSize );
 

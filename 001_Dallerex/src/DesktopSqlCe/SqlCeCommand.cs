@@ -96,22 +96,27 @@ namespace Dallerex.DesktopSqlCe
 
       object obj = null;
 
-      // A negative HResult on the rowset is turned into an InvalidOperationException carrying the
-      // HResult text.
-      if (rowset.HResult < 0)
+      try
       {
-        HResult hResult = new HResult(rowset.HResult);
-        throw new InvalidOperationException(hResult.ToString());
-      }
+        // A negative HResult on the rowset is turned into an InvalidOperationException carrying the
+        // HResult text.
+        if (rowset.HResult < 0)
+        {
+          HResult hResult = new HResult(rowset.HResult);
+          throw new InvalidOperationException(hResult.ToString());
+        }
 
-      // Reads column ordinal 1 of the first row. The result stays null when there are no rows.
-      if (rowset.MoveFirst())
+        // Reads column ordinal 1 of the first row. The result stays null when there are no rows.
+        if (rowset.MoveFirst())
+        {
+          obj = rowset.GetObject(1);
+        }
+      }
+      finally
       {
-        obj = rowset.GetObject(1);
+        rowset.Close();
+        rowset.Dispose();
       }
-
-      rowset.Close();
-      rowset.Dispose();
 
       return obj;
     }

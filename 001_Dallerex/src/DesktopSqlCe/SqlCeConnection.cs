@@ -367,7 +367,7 @@ namespace Dallerex.DesktopSqlCe
 			if( this.m_bIsWrapper )
 				return ;
 
-			if( m_db.IsOpen ) 
+			if( m_pipe.IsOpen ) 
 			{
 				Close() ;
 			}

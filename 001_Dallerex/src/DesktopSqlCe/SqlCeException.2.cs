@@ -71,7 +71,7 @@ namespace Dallerex.DesktopSqlCe
 			pipe.Write(CommandCode.GetOleDbError);
 			// Without an error reply the exception holds only the given message.
 			if(!pipe.WaitFor(CommandCode.OleDbError))
-				return new SqlCeException(pipe,"No exception returned from device.");
+				return new SqlCeException("No exception returned from device.");
 
 			PipeMessage msg = pipe.GetMessage();
             
@@ -98,7 +98,7 @@ namespace Dallerex.DesktopSqlCe
         {
 			pipe.Write(CommandCode.GetOleDbError);
 			if(!pipe.WaitFor(CommandCode.OleDbError))
-				return new SqlCeException(pipe,"No exception returned from device.");
+				return new SqlCeException("No exception returned from device.");
 
 			PipeMessage msg = pipe.GetMessage();
             

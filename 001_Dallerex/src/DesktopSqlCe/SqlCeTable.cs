@@ -62,7 +62,9 @@ namespace Dallerex.DesktopSqlCe
 
 			if ( rowset.HResult < 0 )
 			{
-				throw SqlCeException.FromDevice( pipe );
+				SqlCeException e = SqlCeException.FromDevice( pipe );
+				rowset.Close();
+				throw e;
 			}
 
 			return rowset;
