@@ -43,9 +43,14 @@ namespace Dallerex.Tests
 				Assert.True(pipe.ServerVersion.Major > 0);
 				Assert.Equal(pipe.ClientVersion.ToString(), pipe.ServerVersion.ToString());
 				Assert.Equal(PipeStatus.AlreadyConnected, pipe.TryOpenLocal());
+				SqlCeDatabase db = new SqlCeDatabase(pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
+				Assert.True(db.Create(false));
+				Assert.True(pipe.SelectServer(db.ServerIndex));
 				Assert.True(pipe.Close());
 				Assert.False(pipe.IsOpen);
 				Assert.Equal(PipeStatus.Success, pipe.TryOpenSocket("localhost", 5691));
+				// the new connection has no server selected, and none with the old index
+				Assert.False(pipe.SelectServer(db.ServerIndex));
 			}
 		}
 

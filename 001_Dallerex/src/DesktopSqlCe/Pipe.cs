@@ -444,6 +444,9 @@ namespace Dallerex.DesktopSqlCe
         }
       }
 
+      // A new connection has no server selected, so the next SelectServer reaches the device.
+      m_iServer = -1;
+
       return true;
     }
 
