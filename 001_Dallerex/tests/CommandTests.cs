@@ -233,11 +233,12 @@ namespace Dallerex.Tests
 		[Fact]
 		public void TwoDatabasesOnOnePipeKeepTheirOwnTablesAndTransactions()
 		{
-			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int)");
+			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int IDENTITY(1,1))");
 			SqlCeDatabase db2 = new SqlCeDatabase(conn1.Pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
 			Assert.True(db2.Create(false));
 			SqlCeConnection conn2 = new SqlCeConnection(db2);
 			new SqlCeCommand("CREATE TABLE Two (Id int)", conn2).ExecuteNonQuery();
+			Assert.True(conn1.SqlCeDatabase.AlterIdentity("One", "Id", 1, 1));
 			Assert.Equal(new[] { "One" }, conn1.SqlCeDatabase.GetTableNames());
 
 			new SqlCeCommand("INSERT INTO Two VALUES (1)", conn2).ExecuteNonQuery();

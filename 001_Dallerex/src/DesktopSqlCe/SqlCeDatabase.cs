@@ -582,11 +582,14 @@ namespace Dallerex.DesktopSqlCe
 
 		public bool TrackChanges(int nGeneration)
 		{
+			// As Close, these select this database's server first so a shared pipe reaches it.
+			Select();
 			return (SqlCeApi.SqlCeDbTrack(m_pipe.PipePtr, m_pDb, nGeneration) != 0);
 		}
 
 		public bool TrackMarkedChanges(int nGeneration)
 		{
+			Select();
 			return (SqlCeApi.SqlCeDbTrackMarked(m_pipe.PipePtr, m_pDb, nGeneration) != 0);
 		}
 
@@ -601,6 +604,7 @@ namespace Dallerex.DesktopSqlCe
 			params1.nSeed = nSeed;
 			params1.nIncr = nIncrement;
 
+			Select();
 			return SqlCeApi.TableSetIdentity(m_pipe.PipePtr, ref params1);
 
 		}
