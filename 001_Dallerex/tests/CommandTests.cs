@@ -238,7 +238,6 @@ namespace Dallerex.Tests
 			Assert.True(db2.Create(false));
 			SqlCeConnection conn2 = new SqlCeConnection(db2);
 			new SqlCeCommand("CREATE TABLE Two (Id int)", conn2).ExecuteNonQuery();
-			Assert.True(conn1.SqlCeDatabase.AlterIdentity("One", "Id", 1, 1));
 			Assert.Equal(new[] { "One" }, conn1.SqlCeDatabase.GetTableNames());
 
 			new SqlCeCommand("INSERT INTO Two VALUES (1)", conn2).ExecuteNonQuery();
@@ -251,6 +250,7 @@ namespace Dallerex.Tests
 			tx.Commit();
 			Assert.Equal(2, new SqlCeCommand("SELECT SUM(Id) FROM One", conn1).ExecuteScalar());
 			Assert.Equal(3, new SqlCeCommand("SELECT SUM(Id) FROM Two", conn2).ExecuteScalar());
+			Assert.True(conn1.SqlCeDatabase.AlterIdentity("One", "Id", 1, 1));
 		}
 
 		[Fact]
