@@ -195,6 +195,11 @@ namespace Dallerex.Tests
 			Assert.Equal("uno", new SqlCeCommand("SELECT Name FROM A WHERE Id = 1", conn).ExecuteScalar());
 			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM A", conn).ExecuteScalar());
 			Assert.Equal(3.25, new SqlCeCommand("SELECT Amount FROM A WHERE Id = 3", conn).ExecuteScalar());
+
+			// a builder moved to another adapter no longer builds this one's commands
+			builder.DataAdapter = new SqlCeDataAdapter("SELECT Id, Name FROM A", conn);
+			t.Rows[0]["Name"] = "eins";
+			Assert.Throws<InvalidOperationException>(() => adapter.Update(ds, "A"));
 		}
 
 		[Fact]

@@ -41,8 +41,8 @@ namespace Dallerex.DesktopSqlCe
       {
         SqlCeDataAdapter da = base.DataAdapter as SqlCeDataAdapter;
         // Detaches this builder's handler from the previous adapter so it stops answering that
-        // adapter's row-updating events. Reassigning the same adapter keeps the handler. Attaching
-        // to the new adapter happens through SetRowUpdatingHandler, which the base setter calls.
+        // adapter's row-updating events. Reassigning the same adapter keeps the handler. The base
+        // setter then calls SetRowUpdatingHandler for the old adapter (which detaches) and the new.
         if ( da != value && da != null )
         {
           da.RowUpdating -= m_rowUpdatingEventHandler;
@@ -99,7 +99,13 @@ namespace Dallerex.DesktopSqlCe
     protected override void SetRowUpdatingHandler( DbDataAdapter adapter )
     {
       SqlCeDataAdapter da = adapter as SqlCeDataAdapter;
-      if ( da != null )
+      // Called with the current adapter when it is being replaced (or on Dispose): detach.
+      if ( da != null && da == base.DataAdapter )
+      {
+        da.RowUpdating -= m_rowUpdatingEventHandler;
+        m_rowUpdatingEventHandler = null;
+      }
+      else if ( da != null )
       {
         m_rowUpdatingEventHandler = new SqlCeRowUpdatingEventHandler( SqlCeRowUpdatingHandler );
         da.RowUpdating += m_rowUpdatingEventHandler;
