@@ -146,6 +146,18 @@ namespace Dallerex.Tests
 			SqlCeConnection conn = new SqlCeConnection(db);
 			Assert.Equal(1, new SqlCeCommand("SELECT COUNT(*) FROM Item", conn).ExecuteScalar());
 			Assert.Equal("one", new SqlCeCommand("SELECT Name FROM Item WHERE Id = 1", conn).ExecuteScalar());
+
+			// FillSchema makes the identity read-only; the device's value still comes back
+			new SqlCeCommand("CREATE TABLE Seq (No int IDENTITY(10,5) NOT NULL, Name nvarchar(20))", conn).ExecuteNonQuery();
+			SqlCeTableAdapter seq = new SqlCeTableAdapter(db, "Seq");
+			seq.UpdateMode = SqlCeTableAdapterUpdateMode.WriteThrough;
+			System.Data.DataTable s = seq.FillSchema(new System.Data.DataTable());
+			System.Data.DataRow row = s.NewRow();
+			row["Name"] = "x";
+			s.Rows.Add(row);
+			Assert.Equal(1, seq.Update(s));
+			Assert.Equal(System.Data.DataRowState.Unchanged, row.RowState);
+			Assert.Equal(10, row["No"]);
 		}
 
 		[Theory]

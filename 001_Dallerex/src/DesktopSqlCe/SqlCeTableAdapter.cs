@@ -715,6 +715,10 @@ namespace Dallerex.DesktopSqlCe
 
                 if (rowset.IsNull(iColumn) == false)
                 {
+                    // A read-only column (an identity from FillSchema) takes the device's value
+                    // too: it is made writable for this copy only.
+                    bool bReadOnly = row.Table.Columns[iColumn].ReadOnly;
+                    row.Table.Columns[iColumn].ReadOnly = false;
                     switch (oleDbType)
                     {
                         case OleDbType.WSTR:
@@ -775,6 +779,7 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetDecimal(iColumn);
                             break;
                     }
+                    row.Table.Columns[iColumn].ReadOnly = bReadOnly;
                 }
 
             }
