@@ -749,6 +749,12 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetBoolean(iColumn);
                             break;
 
+                        case OleDbType.DATE:
+                            // An OLE DB DATE is an OLE Automation date, a double.
+                            row[iColumn] = DateTime.FromOADate(BitConverter.ToDouble(rowset.GetBytes(iColumn), 0));
+                            break;
+
+                        case OleDbType.DBTIME:
                         case OleDbType.DBTIMESTAMP:
                             row[iColumn] = rowset.GetDateTime(iColumn);
                             break;
@@ -831,6 +837,12 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetBoolean(iColumn);
                             break;
 
+                        case OleDbType.DATE:
+                            // An OLE DB DATE is an OLE Automation date, a double.
+                            row[iColumn] = DateTime.FromOADate(BitConverter.ToDouble(rowset.GetBytes(iColumn), 0));
+                            break;
+
+                        case OleDbType.DBTIME:
                         case OleDbType.DBTIMESTAMP:
                             row[iColumn] = rowset.GetDateTime(iColumn);
                             break;
