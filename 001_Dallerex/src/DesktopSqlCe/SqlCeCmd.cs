@@ -109,8 +109,8 @@ namespace Dallerex.DesktopSqlCe
 			props.iIndex = m_iIndex;
 			props.bHasText = false;
 
-			// With a device command already present, the text is resent only if CommandText
-			// changed since the last build; otherwise the existing device command runs again.
+			// With a device command already present, the text is resent only if CommandText changed
+			// since the last successful execute; otherwise the existing device command runs again.
 			if (m_iIndex != -1)
 			{
 				if (m_bNewCommand)
@@ -130,10 +130,6 @@ namespace Dallerex.DesktopSqlCe
 			{
 				m_pSqlCmd = SqlCeApi.SqlCmdNewText(ref props, m_strCommand);
 			}
-
-			// Cleared so the next build reuses the device command instead of sending the same text
-			// again.
-			m_bNewCommand = false;
 
 			if (m_pSqlCmd == IntPtr.Zero)
 			{
@@ -214,6 +210,10 @@ namespace Dallerex.DesktopSqlCe
 				throw SqlCeException.FromDevice(hr, pipe);	
 			}
 
+			// Cleared only once the device ran the text, so the next build reuses the device
+			// command instead of sending the same text again; after a failure the text is resent.
+			m_bNewCommand = false;
+
 			return rows;
 		}
 
@@ -257,15 +257,20 @@ namespace Dallerex.DesktopSqlCe
 			if (hr < 0)
 			{
 				HResult result = new HResult(hr);
-				throw SqlCeException.FromDevice(result, pipe);
+				SqlCeException ex = SqlCeException.FromDevice(result, pipe);
+				// The rowset the execute returned is released on every path.
+				SqlCeApi.RowsetClose(pipe.PipePtr, pRowset);
+				throw ex;
 			}
 
 			RowsetInfo info;
 
 			SqlCeApi.RowsetGetInfo(pRowset, out info);
 			m_iIndex = info.iIndex;
+			m_bNewCommand = false;
 			// RecordsAffected is set only here and returned as well.
 			m_nRows = SqlCeApi.GetRowCount(pRowset);
+			SqlCeApi.RowsetClose(pipe.PipePtr, pRowset);
 			SqlCeApi.SqlCmdDelete(m_pSqlCmd);
 			m_pSqlCmd = IntPtr.Zero;
 			
