@@ -45,7 +45,9 @@ namespace Dallerex.Tests
 			}
 			Assert.True(File.Exists(Path.Combine(TestDevice.Dir, "My Documents", strFile.Substring(14))));
 
-			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile);
+			// a new string leaves nothing of the previous one (here a socket on a port that fails)
+			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile + ";dssce:ip=127.0.0.1;dssce:port=0");
+			conn.ConnectionString = "Data Source=" + strFile;
 			conn.Open();
 			Assert.Equal(ConnectionState.Open, conn.State);
 			conn.Close();

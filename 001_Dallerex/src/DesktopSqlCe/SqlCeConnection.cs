@@ -148,6 +148,15 @@ namespace Dallerex.DesktopSqlCe
 			// Tags are matched against a lower-cased copy, but values are cut from the original
 			// string so passwords and paths keep their case.
 			string strConn = m_strConnection.ToLower() ;
+
+			// A new string starts from the default transport and no password, so nothing of a
+			// previous string stays in effect.
+			m_strIP = "" ;
+			m_nPort = 5691 ;
+			m_bUseRapi = true ;
+			m_bLocal = false ;
+			m_db.Password = "" ;
+
 			string strValue = Extract("data source", strConn) ;
 			if( strValue.Length > 0 )
 			{ 
