@@ -45,7 +45,9 @@ namespace Dallerex.Tests
 			}
 			Assert.True(File.Exists(Path.Combine(TestDevice.Dir, "My Documents", strFile.Substring(14))));
 
-			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile);
+			// a new string leaves nothing of the previous one (here a socket on a port that fails)
+			SqlCeConnection conn = new SqlCeConnection("Data Source=" + strFile + ";dssce:ip=127.0.0.1;dssce:port=0");
+			conn.ConnectionString = "Data Source=" + strFile;
 			conn.Open();
 			Assert.Equal(ConnectionState.Open, conn.State);
 			conn.Close();
@@ -195,6 +197,11 @@ namespace Dallerex.Tests
 			Assert.Equal("uno", new SqlCeCommand("SELECT Name FROM A WHERE Id = 1", conn).ExecuteScalar());
 			Assert.Equal(2, new SqlCeCommand("SELECT COUNT(*) FROM A", conn).ExecuteScalar());
 			Assert.Equal(3.25, new SqlCeCommand("SELECT Amount FROM A WHERE Id = 3", conn).ExecuteScalar());
+
+			// a builder moved to another adapter no longer builds this one's commands
+			builder.DataAdapter = new SqlCeDataAdapter("SELECT Id, Name FROM A", conn);
+			t.Rows[0]["Name"] = "eins";
+			Assert.Throws<InvalidOperationException>(() => adapter.Update(ds, "A"));
 		}
 
 		[Fact]
@@ -233,7 +240,7 @@ namespace Dallerex.Tests
 		[Fact]
 		public void TwoDatabasesOnOnePipeKeepTheirOwnTablesAndTransactions()
 		{
-			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int)");
+			SqlCeConnection conn1 = NewDatabase("CREATE TABLE One (Id int IDENTITY(1,1))");
 			SqlCeDatabase db2 = new SqlCeDatabase(conn1.Pipe, @"\My Documents\" + Guid.NewGuid().ToString("N") + ".sdf");
 			Assert.True(db2.Create(false));
 			SqlCeConnection conn2 = new SqlCeConnection(db2);
@@ -250,6 +257,7 @@ namespace Dallerex.Tests
 			tx.Commit();
 			Assert.Equal(2, new SqlCeCommand("SELECT SUM(Id) FROM One", conn1).ExecuteScalar());
 			Assert.Equal(3, new SqlCeCommand("SELECT SUM(Id) FROM Two", conn2).ExecuteScalar());
+			Assert.True(conn1.SqlCeDatabase.AlterIdentity("One", "Id", 1, 1));
 		}
 
 		[Fact]

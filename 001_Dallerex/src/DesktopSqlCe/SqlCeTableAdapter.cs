@@ -715,6 +715,10 @@ namespace Dallerex.DesktopSqlCe
 
                 if (rowset.IsNull(iColumn) == false)
                 {
+                    // A read-only column (an identity from FillSchema) takes the device's value
+                    // too: it is made writable for this copy only.
+                    bool bReadOnly = row.Table.Columns[iColumn].ReadOnly;
+                    row.Table.Columns[iColumn].ReadOnly = false;
                     switch (oleDbType)
                     {
                         case OleDbType.WSTR:
@@ -745,6 +749,12 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetBoolean(iColumn);
                             break;
 
+                        case OleDbType.DATE:
+                            // An OLE DB DATE is an OLE Automation date, a double.
+                            row[iColumn] = DateTime.FromOADate(BitConverter.ToDouble(rowset.GetBytes(iColumn), 0));
+                            break;
+
+                        case OleDbType.DBTIME:
                         case OleDbType.DBTIMESTAMP:
                             row[iColumn] = rowset.GetDateTime(iColumn);
                             break;
@@ -775,6 +785,7 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetDecimal(iColumn);
                             break;
                     }
+                    row.Table.Columns[iColumn].ReadOnly = bReadOnly;
                 }
 
             }
@@ -826,6 +837,12 @@ namespace Dallerex.DesktopSqlCe
                             row[iColumn] = rowset.GetBoolean(iColumn);
                             break;
 
+                        case OleDbType.DATE:
+                            // An OLE DB DATE is an OLE Automation date, a double.
+                            row[iColumn] = DateTime.FromOADate(BitConverter.ToDouble(rowset.GetBytes(iColumn), 0));
+                            break;
+
+                        case OleDbType.DBTIME:
                         case OleDbType.DBTIMESTAMP:
                             row[iColumn] = rowset.GetDateTime(iColumn);
                             break;
