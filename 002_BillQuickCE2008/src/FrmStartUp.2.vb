@@ -178,11 +178,11 @@ Partial Public Class FrmStartUp
         gp_cnGlobal(True)
         sAccessString_Custom = " SELECT COUNT(*)"
         sAccessString_Custom = sAccessString_Custom & " FROM WebUsers"
-        sAccessString_Custom = sAccessString_Custom & " WHERE (((WebUsers.EmployeeID)=?) AND ((WebUsers.Misc1)=?));" 'ENT-1827
+        sAccessString_Custom = sAccessString_Custom & " WHERE (((WebUsers.EmployeeID)=?) AND ((WebUsers.Misc1) Like ?));" 'ENT-1827
         gp_cnGlobal(True)
         cmdTemp = New OleDbCommand(sAccessString_Custom, cnGlobal)
         cmdTemp.Parameters.AddWithValue("EmployeeID", gs_TempUserID)
-        cmdTemp.Parameters.AddWithValue("Misc1", gs_ProdCode & "")
+        cmdTemp.Parameters.AddWithValue("Misc1", "CE08%")
         Dim oRes As Object
         oRes = cmdTemp.ExecuteScalar
         iHitCount = oRes
@@ -235,11 +235,11 @@ Partial Public Class FrmStartUp
         Dim rsTemp As OleDbDataReader 'ADODB.Recordset
         'Check if it is supervisor
 
-        If (UCase(Trim(txtAdmin.Text)) <> "SUPERVISOR") And Trim(txtAdmin.Text) = "" And Trim(txtPassword.Text) = "" Then
+        If (UCase(Trim(txtAdmin.Text)) <> "SUPERVISOR") And Trim(txtAdmin.Text) = "" And Trim(txtPasswordAdmin.Text) = "" Then
             cmdUpdateUsers.Enabled = False
             txtAdmin.Enabled = True
-            txtPassword.Enabled = True
-            txtPassword.Text = ""
+            txtPasswordAdmin.Enabled = True
+            txtPasswordAdmin.Text = ""
             CmdMovetoWU.Enabled = False
 
             Exit Sub
@@ -291,17 +291,17 @@ Partial Public Class FrmStartUp
                     gs_Password = gs_TempPassword
                     cmdUpdateUsers.Enabled = True
                     cmdLogin.Text = "Logout"
-                    txtPassword.Enabled = False
+                    txtPasswordAdmin.Enabled = False
                 Else
                     cmdLogin.Text = "Login"
                     txtAdmin.Enabled = True
-                    txtPassword.Enabled = True
-                    txtPassword.Text = ""
+                    txtPasswordAdmin.Enabled = True
+                    txtPasswordAdmin.Text = ""
                 End If
             End While
         Catch
         Finally
-            rsTemp.Close()
+            If rsTemp IsNot Nothing Then rsTemp.Close()
             rsTemp = Nothing
         End Try
 
@@ -490,7 +490,7 @@ Partial Public Class FrmStartUp
 
 
         Finally
-            If Not rsTemp.IsClosed Then
+            If rsTemp IsNot Nothing AndAlso Not rsTemp.IsClosed Then
                 rsTemp.Close()
                 rsTemp = Nothing
             End If

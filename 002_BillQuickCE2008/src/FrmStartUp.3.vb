@@ -188,7 +188,7 @@ Exit_gf_checkversionst:
                 ' The restrictions are catalog, schema, table name and table type, so only a
                 ' table named BQSTable in this catalog is requested.
                 lt_pvi = lc_cnSQLserver.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, New Object() {ls_TableName, Nothing, "BQSTable", Nothing})
-                If lt_pvi.Rows.Count >= 0 Then
+                If lt_pvi.Rows.Count > 0 Then
                     cmbDatabase.Items.Add(lt_DBSchema.Rows(li_LoopCtrl)("CATALOG_NAME").ToString)
                 End If
                 lt_pvi = Nothing
