@@ -111,6 +111,7 @@ Module Declares
         os_sql = "SELECT ParamValue FROM BQSTable " & _
                  "WHERE ParamName = ?"
         cmdCustom = New OleDbCommand(os_sql, cnGlobal)
+        os_sql = ""
         cmdCustom.Parameters.AddWithValue("@ParamName", ls_ParamName)
         os_sql = cmdCustom.ExecuteScalar() & ""
 

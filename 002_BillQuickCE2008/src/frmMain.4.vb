@@ -470,7 +470,7 @@ Partial Public Class frmMain
             ' On error the company name is cleared, which later blocks registration.
             gs_CoName = ""
         Finally
-            If rsTemp.IsClosed = False Then
+            If rsTemp IsNot Nothing AndAlso rsTemp.IsClosed = False Then
                 rsTemp.Close()
                 rsTemp = Nothing
             End If

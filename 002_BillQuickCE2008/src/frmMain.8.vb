@@ -369,7 +369,7 @@ Partial Public Class frmMain
             MessageBox.Show(oExcept.Message)
             Return
         Finally
-            readerTemp.Close()
+            If readerTemp IsNot Nothing Then readerTemp.Close()
             readerTemp = Nothing
         End Try
 
