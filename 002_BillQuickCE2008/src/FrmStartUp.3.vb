@@ -389,10 +389,11 @@ Err_isValidDB2:
                 Else
                     gs_ConnectString = "Provider=SQLOLEDB;Data Source=" & txtServerName.Text & _
                     ";Initial Catalog=" & cmbDatabase.Text.Trim & _
-                    ";User ID=" & txtUserID.Text.Trim & _
-                    ";Password=" & txtPassword.Text.Trim & _
+                    ";User ID=BillQuickSQL" & _
+                    ";Password=" & gs_DBPassword & _
                     ""
                 End If
+                lc_Cn1.Close()
                 GoTo OpenCn
             End If
             gs_DBPassword = InputBox("Please enter password for BillQuickSQL User", "User Password")

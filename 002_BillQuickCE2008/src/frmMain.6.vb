@@ -491,8 +491,9 @@ ErrHand:
                 If chkUseWinAuth.Checked = True Then
                     gs_ConnectString = "Provider=SQLOLEDB;Data Source=" & txtServerName.Text & ";Initial Catalog=" & cmbDatabase.Text.Trim & ";Integrated Security = SSPI;"
                 Else
-                    gs_ConnectString = "Provider=SQLOLEDB;Data Source=" & txtServerName.Text.Trim & ";Initial Catalog=" & cmbDatabase.Text.Trim & ";User ID=" & txtSaID.Text.Trim & ";Password=" & txtSaPwd.Text.Trim()
+                    gs_ConnectString = "Provider=SQLOLEDB;Data Source=" & txtServerName.Text.Trim & ";Initial Catalog=" & cmbDatabase.Text.Trim & ";User ID=BillQuickSQL;Password=" & gs_DBPassword
                 End If
+                conTmp.Close()
                 ' Only the UPDATE paths retry the connection; the INSERT path falls through and
                 ' returns False.
                 GoTo Retry
