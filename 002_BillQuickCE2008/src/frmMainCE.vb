@@ -83,8 +83,8 @@ Partial Public Class frmMain
         If (Declares.gf_GetRegSetting("CE08", "GENERAL", "Load_Wizard", "0", False) = "0") Then
             ' Application.Run blocks until the wizard form closes, so this happens before any
             ' control below exists. Starting a second message loop on a thread that already runs
-            ' one throws, so the form must be constructed before the thread's message loop starts.
-            Application.Run(FrmStartUp.DefInstance())
+            ' one throws, so there the wizard is shown as a dialog instead.
+            If Application.MessageLoop Then FrmStartUp.DefInstance().ShowDialog() Else Application.Run(FrmStartUp.DefInstance())
         End If
 
         '__________________Will execute Front End as Child of Wizard if Touch id doesnt exist------

@@ -308,6 +308,9 @@ hell:
 crap:
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            If Not rs Is Nothing Then rs.Close()
+            If Not cm Is Nothing Then cm.Dispose()
         End Try
     End Sub
 
