@@ -188,7 +188,7 @@ Exit_gf_checkversionst:
                 ' The restrictions are catalog, schema, table name and table type, so only a
                 ' table named BQSTable in this catalog is requested.
                 lt_pvi = lc_cnSQLserver.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, New Object() {ls_TableName, Nothing, "BQSTable", Nothing})
-                If lt_pvi.Rows.Count >= 0 Then
+                If lt_pvi.Rows.Count > 0 Then
                     cmbDatabase.Items.Add(lt_DBSchema.Rows(li_LoopCtrl)("CATALOG_NAME").ToString)
                 End If
                 lt_pvi = Nothing
@@ -389,10 +389,11 @@ Err_isValidDB2:
                 Else
                     gs_ConnectString = "Provider=SQLOLEDB;Data Source=" & txtServerName.Text & _
                     ";Initial Catalog=" & cmbDatabase.Text.Trim & _
-                    ";User ID=" & txtUserID.Text.Trim & _
-                    ";Password=" & txtPassword.Text.Trim & _
+                    ";User ID=BillQuickSQL" & _
+                    ";Password=" & gs_DBPassword & _
                     ""
                 End If
+                lc_Cn1.Close()
                 GoTo OpenCn
             End If
             gs_DBPassword = InputBox("Please enter password for BillQuickSQL User", "User Password")
