@@ -408,7 +408,10 @@ Partial Public Class frmMain
                         If OT = -1 And fs_OTMulti <> "" Then
                             Dim fs_EmployeeBillRate As String
                             fs_EmployeeBillRate = .Rows(0)("FSBillRate") & ""
-                            If fs_EmployeeBillRate = "" Then fs_EmployeeBillRate = .Rows(0)("EmpBillRate")
+                            ' The employee's bill rate is that of the line's own employee (Employee_1, column 17) or,
+                            ' on a line for an employee group, of the member (Employee, column 13): Jet names these
+                            ' columns Employee_1.EmpBillRate and Employee.EmpBillRate, SQL Server EmpBillRate1 and EmpBillRate.
+                            If fs_EmployeeBillRate = "" Then fs_EmployeeBillRate = IIf(IsDBNull(.Rows(0)(17)), .Rows(0)(13), .Rows(0)(17))
                             fs_BillRate = fs_EmployeeBillRate * .Rows(0)("FSOTMulti")
                             Dim fs_EmployeeCostRate As String
                             fs_EmployeeCostRate = .Rows(0)("FSCostRate") & ""
@@ -422,7 +425,7 @@ Partial Public Class frmMain
                             ' example, cost 40 times a direct multiplier of 2.5 gives a bill rate
                             ' of 100. With both blank, the bill rate is left as it was.
                             If fs_BRMarkup <> "" Then
-                                fs_BillRate = .Rows(0)("EmpBillRate") * .Rows(0)("FSBRMarkup")
+                                fs_BillRate = IIf(IsDBNull(.Rows(0)(17)), .Rows(0)(13), .Rows(0)(17)) * .Rows(0)("FSBRMarkup")
                             Else
                                 If fs_DirectMulti <> "" Then
                                     fs_BillRate = .Rows(0)("EmpCostRate") * .Rows(0)("FSDirectMulti")

@@ -197,7 +197,8 @@ Partial Public Class frmMain
                 ' last row the reader returns.
                 While odrExp.Read
                     objMain.fs_Cost = odrExp.Item("ExpCost") & ""
-                    objMain.fd_ExpMarkup = odrExp.Item("FSExpMarkup") & ""
+                    ' A null markup leaves the expense's own, as a null cost leaves the entry's.
+                    If Not IsDBNull(odrExp.Item("FSExpMarkup")) Then objMain.fd_ExpMarkup = odrExp.Item("FSExpMarkup")
                     ' A tax-exempt project zeroes all three expense taxes and the flag, whatever
                     ' the fee-schedule row holds.
                     If gf_IsProjectTaxExempted(ProjID) Then

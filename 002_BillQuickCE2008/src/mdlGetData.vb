@@ -129,7 +129,8 @@ Module mdlGetData
             End If
         End Try
 
-        If l_ds IsNot Nothing Then
+        ' A read that failed made no table.
+        If l_ds.Tables("TETableDevice") IsNot Nothing Then
             If l_ds.Tables("TETableDevice").Rows.Count > 0 Then
                 With l_OleDbCommand
                     .Connection = cnGlobal
@@ -418,6 +419,8 @@ gTETaxes:
                     l_da.Update(l_dtTimeEntry)
                 Catch pemp As Exception
                     System.Windows.Forms.MessageBox.Show(pemp.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    ' The device entries stay unsent, to come again on the next sync.
+                    Return False
                 Finally
                     l_dtTimeEntry = Nothing
                     l_da.Dispose()
@@ -458,8 +461,8 @@ gTETaxes:
                 l_OleSqlCommand = Nothing
             End If
         End If
-        ' True is returned whenever the device read did not end the function early, including when
-        ' no rows were read.
+        ' True is returned whenever neither the device read nor the desktop insert ended the function
+        ' early, including when no rows were read.
         fp_GetTimeEntriesFromPPC = True
 
     End Function
@@ -794,6 +797,7 @@ gETaxes:
                     l_da.Update(l_dtExpenseLog)
                 Catch pemp As Exception
                     System.Windows.Forms.MessageBox.Show(pemp.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return False
                 Finally
                     l_dtExpenseLog = Nothing
                     l_da.Dispose()

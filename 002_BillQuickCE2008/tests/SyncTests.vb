@@ -142,7 +142,13 @@ Public Class SyncTests
             " (6, 'EMP2', 'P1', 'A1', 'Not mine', 'Bridge', '90', '35', '1', '1', NULL, NULL, NULL, 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
             " (7, 'EMP1', 'P1', 'A1', 'Sent', 'Bridge', '100', '40', '3', '3', NULL, NULL, '1', 0, 1, 0, 0, 0, NULL, '12/13/2026')," &
             " (8, 'EMP1', 'P3', 'A2', 'Night', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026')," &
-            " (9, 'EMP1', 'P1', 'A4', 'Short', 'Bridge', '100', '40', '0.2', '0.2', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026');")
+            " (9, 'EMP1', 'P1', 'A4', 'Short', 'Bridge', '100', '40', '0.2', '0.2', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
+            " (10, 'EMP1', 'P3', 'A1', 'Markup', 'Road', '100', '40', '2', '2', NULL, NULL, '0', 0, 1, 0, 0, 0, NULL, '12/15/2026')," &
+            " (11, 'EMP1', 'P3', 'A4', 'Night filing', 'Road', '100', '40', '1', '1', NULL, NULL, '0', 0, 1, 0, 0, 1, NULL, '12/15/2026');")
+        ' fee schedule lines without a bill rate: one for EMP1's group with a bill rate markup (10), one for EMP1 with an overtime multiplier (11)
+        gp_Desktop("INSERT INTO EmployeeGroupDetail VALUES ('EG2', 'EMP1');" &
+                   "INSERT INTO FeeScheduleDetail (FSID, ActivityID, EGID, FSBRMarkup) VALUES ('FS1', 'A1', 'EG2', 1.2);" &
+                   "INSERT INTO FeeScheduleDetail (FSID, ActivityID, EmployeeID, FSOTMulti) VALUES ('FS1', 'A4', 'EMP1', 2);")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
@@ -156,14 +162,17 @@ Public Class SyncTests
 
         Assert.Empty(ls_Boxes)
         ' 1: hours rounded up to the quarter, taxed by its activity; 3: rates from the fee schedule,
-        ' 8 (overtime) times its overtime multiplier; 9 keeps its hours, its activity having no minimum
+        ' 8 (overtime) times its overtime multiplier; 9 keeps its hours, its activity having no minimum;
+        ' 10 and 11 take the employee's bill rate times the line's markup or overtime multiplier
         Assert.Equal("EMP1|P1|A1|Survey east|12/14/2026 00:00:00|True|7.25|7.25|40|100|Site visit|True|5|True|False|True|480|906|False / " &
                      "EMP1|P1|A4|Short|12/15/2026 00:00:00|True|0.25|0.25|40|100||False|0|False|False|True|||False / " &
+                     "EMP1|P3|A1|Markup|12/15/2026 00:00:00|True|2|2|40|120||False|5|True|False|True|||False / " &
                      "EMP1|P3|A2|Plans|12/15/2026 00:00:00|True|2|2|60|150||False|0|False|False|True|||False / " &
-                     "EMP1|P3|A2|Night|12/15/2026 00:00:00|True|1|1|90|225||False|0|False|False|True|||True",
+                     "EMP1|P3|A2|Night|12/15/2026 00:00:00|True|1|1|90|225||False|0|False|False|True|||True / " &
+                     "EMP1|P3|A4|Night filing|12/15/2026 00:00:00|True|1|1|40|200||False|0|False|False|True|||True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ActivityID, TEDescription, TEDate, TEBill, TEHours, aHours, TECostRate," &
                              " TEBillRate, TEMemo, TEMemoExists, TETax1, TETaxFlag, TEFlag1, TEFlag2, StartTime, stopTime, TEOT FROM TimeEntry ORDER BY ProjectID, TEOT, ActivityID"))
-        Assert.Equal("4", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
+        Assert.Equal("6", gf_Rows("SELECT COUNT(DISTINCT TEID) FROM TimeEntry WHERE TEID LIKE '%-%-%-%-%'"))
         ' rejected by the rules (2 completed, 4 over its limit) and the check (5); 6 is another user's
         Assert.Equal("2|F / 4|F / 5|F / 6| / 7|1", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry ORDER BY TEID", True))
     End Sub
@@ -178,7 +187,9 @@ Public Class SyncTests
             " (3, 'EMP1', 'P3', 'X2', 'Meals', 'Road', '25', '50', '2', 0, '0', 0, 1, 0, 0, NULL, '12/15/2026')," &
             " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
             " (5, 'EMP1', 'P1', 'MILAGE', 'Typo', 'Bridge', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
-            " (6, 'EMP1', 'P9', 'X1', 'Gone', 'Pier', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+            " (6, 'EMP1', 'P9', 'X1', 'Gone', 'Pier', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (7, 'EMP1', 'P3', 'X1', 'Miles road', 'Road', '0.5', '5', '10', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+        gp_Desktop("INSERT INTO FeeScheduleDetailExp (FSExpID, ExpID, EmployeeID, ExpCost) VALUES ('FSE1', 'X1', 'EMP1', 0.6);")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
             Sub(f)
@@ -190,13 +201,14 @@ Public Class SyncTests
 
         Assert.Empty(ls_Boxes)
         ' 1: cost x units, marked up 10% and taxed 10% by the expense; 3: cost and markup from the
-        ' project's expense fee schedule
+        ' project's expense fee schedule; 7: cost and taxes (none) from it, its markup being empty the expense's
         Assert.Equal("EMP1|P1|X1|Miles|12/14/2026 00:00:00|True|20|72.6|3|Trip|True|True|10|10|True|False / " &
+                     "EMP1|P3|X1|Miles road|12/15/2026 00:00:00|True|0.6|6.6|10||False|True|0|10|False|False / " &
                      "EMP1|P3|X2|Meals|12/15/2026 00:00:00|True|30|72|2||False|False|0|20|False|True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ExpID, ELDescription, ELDate, ELBillable, ELcost, ELChgAmt, ELUnits," &
-                             " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID"))
+                             " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID, ExpID"))
         ' sent ones marked '1', the rejected ones (2, completed project; 5, 6 unknown expense, project) 'F'; another user's stays unsent
-        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
+        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F / 7|1", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
     End Sub
 
     ''' <summary>The device's master tables after a sync, one "table: rows" line each.</summary>
@@ -259,9 +271,12 @@ Public Class SyncTests
     Private Const ONE_ENTRY As String =
         "INSERT INTO TimeEntry (TEID, EmployeeID, ProjectID, ActivityID, TEHours, aHours, TESendStatus, TEPosted, TEBillable, TEXtraWork, IsSub, TEOT, TEDate)" &
         " VALUES (1, 'EMP1', 'P1', 'A1', '2', '2', '0', 0, 1, 0, 0, 0, '12/14/2026');"
+    Private Const ONE_EXPENSE As String =
+        "INSERT INTO ExpenseLog (ELID, EmployeeID, ProjectID, ExpID, ELCost, ELUnits, ELSendStatus, ELPosted, ELBillable, IsSub, Reimbursable, ELDate)" &
+        " VALUES (1, 'EMP1', 'P1', 'X1', '20', '1', '0', 0, 1, 0, 1, '12/14/2026');"
 
     <Fact>
-    Public Sub SyncStopsWhenTheDeviceIsNotReached()
+    Public Sub SyncFailuresAreReportedAndLoseNoEntry()
         ' the program's own pipe carries a licence, which the device refuses
         gp_CreateDevice(ONE_ENTRY)
         Dim ls_Boxes As List(Of String) = fp_Sync(Sub(f) gp_Steps(f, True, False, False), pb_Licensed:=True)
@@ -282,6 +297,28 @@ Public Class SyncTests
                          File.Move(ls_Device & ".away", ls_Device)
                      End Sub))
         Assert.Equal("P1|2", gf_Rows("SELECT ProjectID, TEHours FROM TimeEntry"))
+
+        ' a device database without the TimeEntry table: its read is reported, and the expense entries still come
+        File.Delete(ls_Device)
+        gp_CreateDevice("DROP TABLE TimeEntry;" & ONE_EXPENSE)
+        Dim ls_Read As List(Of String) = fp_Sync(Sub(f) gp_Steps(f, True, True, False))
+        Assert.Equal(1, ls_Read.Count)
+        Assert.StartsWith("fp_GetTimeEntriesFromPPC: no such table: TimeEntry", ls_Read(0))
+        Assert.Equal("X1|20", gf_Rows("SELECT ExpID, ELcost FROM ExpenseLog"))
+
+        ' a desktop database that refuses the new entries: each import stops at the message, and the
+        ' entries stay on the device unsent
+        gp_Desktop("CREATE TRIGGER TE_Locked BEFORE INSERT ON TimeEntry BEGIN SELECT RAISE(ABORT, 'TimeEntry is locked'); END;" &
+                   "CREATE TRIGGER EL_Locked BEFORE INSERT ON ExpenseLog BEGIN SELECT RAISE(ABORT, 'ExpenseLog is locked'); END;")
+        File.Delete(ls_Device)
+        gp_CreateDevice(ONE_ENTRY & ONE_EXPENSE)
+        Assert.Equal({"Error: TimeEntry is locked", "Error: ExpenseLog is locked"}, fp_Sync(
+            Sub(f)
+                gp_Steps(f, True, True, False)
+                f.chkDeleteTE.Checked = True : f.chkDeleteEXp.Checked = True
+            End Sub, p_Again:=Sub(f) gp_Steps(f, False, True, False)))
+        Assert.Equal("1|0", gf_Rows("SELECT TEID, TESendStatus FROM TimeEntry", True))
+        Assert.Equal("1|0", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog", True))
     End Sub
 
     <Fact>
