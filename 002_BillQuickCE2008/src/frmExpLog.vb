@@ -7,8 +7,8 @@ Public Class frmExpLog
 
     ''' <summary>
     ''' Zero means a new entry; any other value is the ExpenseLog row that fnDisplayELEntry loads
-    ''' and Save updates. Every menu action resets it to 0 because the form is hidden, not closed,
-    ''' and is reused.
+    ''' and Save updates. Every menu action that goes through resets it to 0 because the form is
+    ''' hidden, not closed, and is reused.
     ''' </summary>
     Public ELID As Integer = 0
 
@@ -132,7 +132,7 @@ Public Class frmExpLog
         Dim lcmd_Command As New SqlCeCommand(pString, m_cnGlobal)
         Return lcmd_Command.ExecuteScalar() & ""
     End Function
-    Private Sub fp_InsertEL()
+    Private Function fp_InsertEL() As Boolean
 
         Try
             Call gp_OpenConnectionCE(True)
@@ -140,9 +140,7 @@ Public Class frmExpLog
             ''Get next ELID
             Dim cmd As New SqlCeCommand("Select Max(ElID) From ExpenseLog", m_cnGlobal)
             Dim NewELID As Object
-            ' Int16 limits the new ID to 32767; a larger Max(ElID) raises OverflowException, which
-            ' the SqlCeException handler does not catch.
-            Dim inewELID As Int16
+            Dim inewELID As Integer
             NewELID = cmd.ExecuteScalar()
             ' An empty ExpenseLog gives DBNull, so the first entry gets ELID 1.
             If Not IsDBNull(NewELID) Then
@@ -154,7 +152,7 @@ Public Class frmExpLog
             ''*** Validations ****
             If Me.txtELDescription.Text.Length > 100 Then
                 MessageBox.Show("Description is too long", "Message")
-                Exit Sub
+                Exit Function
             End If
 
             ''*** Insert EL Entry ****
@@ -231,21 +229,22 @@ Public Class frmExpLog
 
             Ins.ExecuteNonQuery()
             Ins.Parameters.Clear()
+            fp_InsertEL = True
 
 
         Catch ex As SqlCeException
             MsgBox(ex.Message.ToString, vbOKOnly)
         End Try
 
-    End Sub
-    Private Sub fp_UpdateEL()
+    End Function
+    Private Function fp_UpdateEL() As Boolean
 
         Try
 
             ''*** Validations ****
             If Me.txtELDescription.Text.Length > 100 Then
                 MessageBox.Show("Description is too long", "Message")
-                Exit Sub
+                Exit Function
             End If
 
             Call gp_OpenConnectionCE(True)
@@ -282,13 +281,14 @@ Public Class frmExpLog
 
             If gf_ExecuteNonQuery(strSQL) > 0 Then
             End If
+            fp_UpdateEL = True
 
 
         Catch ex As SqlCeException
             MsgBox(ex.Message.ToString, vbOKOnly)
         End Try
 
-    End Sub
+    End Function
     ''' <summary>
     ''' IDs are checked in the order employee, expense, project, and only the first failure is
     ''' reported. This also recalculates the charge amount as a side effect.
@@ -313,6 +313,9 @@ Public Class frmExpLog
         '*** Populate charge amount or leave it blank ***
         If Me.txtELCost.Text = "" Or Me.txtELUnits.Text = "" Then
             Me.txtELChgAmt.Text = ""
+        ElseIf Not IsNumeric(Me.txtELCost.Text) Or Not IsNumeric(Me.txtELUnits.Text) Then
+            sErr = "Cost and Units need to be numeric values."
+            Return False
         Else
             Me.txtELChgAmt.Text = Me.txtELCost.Text * Me.txtELUnits.Text
         End If
@@ -444,7 +447,7 @@ Public Class frmExpLog
         End If
 
         ' The clone is a new row with the next ELID; the entry it was copied from stays unchanged.
-        fp_InsertEL()
+        If Not fp_InsertEL() Then Exit Sub
         ELID = 0
         Me.Hide()
     End Sub
@@ -474,12 +477,12 @@ Public Class frmExpLog
         ' A nonzero ELID updates that row; zero inserts a new one.
         If ELID <> 0 Then
             SentToEL = True
-            fp_UpdateEL()
+            If Not fp_UpdateEL() Then Exit Sub
             Me.Hide()
             ELID = 0
         Else
             SentToEL = True
-            fp_InsertEL()
+            If Not fp_InsertEL() Then Exit Sub
             Me.Hide()
             ELID = 0
         End If

@@ -146,11 +146,11 @@ Partial Public Class frmTimeEntry
         Catch scEx As SqlCeException
             MsgBox(scEx.Message.ToString, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "fp_DisplayTEEntry")
         Finally
-            dr.Close()
+            If dr IsNot Nothing Then dr.Close()
         End Try
     End Sub
 
-    Private Sub fp_UpdateTERecord()
+    Private Function fp_UpdateTERecord() As Boolean
 
         Try
         Call gp_OpenConnectionCE(True)
@@ -165,14 +165,14 @@ Partial Public Class frmTimeEntry
         ' Length is checked before Trim, against the 100-character limit.
         If txtDescription.Text.Length > 100 Then
             MessageBox.Show("Description is too long", "Message")
-            Exit Sub
+            Exit Function
         End If
 
         ' Only the exact text "0" is rejected here, so "0.00" passes. Blank boxes were already
         ' filled or refused by fnValidate.
         If txtAhrs.Text = "0" Or txtBHrs.Text = "0" Then
             MessageBox.Show("Hours cannot be zero.", "Message")
-            Exit Sub
+            Exit Function
         End If
 
             strSql = "UPDATE TimeEntry "
@@ -192,15 +192,15 @@ Partial Public Class frmTimeEntry
         ' without StartTime and StopTime.
         Try
             ' update start time and end time
-            If cboStartTime.SelectedIndex <> 0 Or cboEndTime.SelectedIndex <> 0 Then
-                ' Index 0 is the blank entry from fp_populateTimeSlotCombos, so times are written
-                ' when either combo is off it. Times are stored as minutes since midnight.
+            If cboStartTime.Text.Trim <> "" Or cboEndTime.Text.Trim <> "" Then
+                ' Times are written when either combo holds one, as minutes since midnight; with both
+                ' blank they are stored as NULL, as on insert.
                 fp_GetTimeSlotValue(CDate((m_picker.Value.ToShortDateString & " " & cboStartTime.Text).ToString), CDate((m_picker.Value.ToShortDateString & " " & cboEndTime.Text).ToString), 0.25, intStartTime, intStopTime)
                 strSql = strSql & " StartTime =" & intStartTime & " ,"
                 strSql = strSql & " StopTime =" & intStopTime & " ,"
             Else
-                strSql = strSql & " StartTime = '' ,"
-                strSql = strSql & " StopTime = '' ,"
+                strSql = strSql & " StartTime = NULL ,"
+                strSql = strSql & " StopTime = NULL ,"
             End If
         Catch ex As Exception
             MsgBox(ex.Message.ToString)
@@ -222,23 +222,23 @@ Partial Public Class frmTimeEntry
             'update data
             If gf_ExecuteNonQuery(strSql) > 0 Then
             End If
+            fp_UpdateTERecord = True
 
         Catch scEx As SqlCeException
             MsgBox(scEx.Message.ToString)
         End Try
-    End Sub 'fp_UpdateTERecord
+    End Function 'fp_UpdateTERecord
 
-    Private Sub fp_InsertTEdata()
+    Private Function fp_InsertTEdata() As Boolean
         'insert time entry record into TimeEntry table
         Dim cmMaxID As SqlCeCommand
-        Dim ntTeid As Short
+        Dim ntTeid As Integer
         Dim cm As SqlCeCommand
 
             'Retrieve Database connection from m_cnGlobal
             Call gp_OpenConnectionCE(True)
 
-            ' Max(TEID) returns DBNull on an empty table, so the first entry gets TEID 1. ntTeid
-            ' is a Short, so the existing maximum must stay below 32767.
+            ' Max(TEID) returns DBNull on an empty table, so the first entry gets TEID 1.
             cmMaxID = New SqlCeCommand("SELECT Max(TEID) FROM TimeEntry;", m_cnGlobal)
 
             Dim varTeid As Object
@@ -258,12 +258,12 @@ Partial Public Class frmTimeEntry
             'check if desceiption is < 100 character limit for datbase                  
             If txtDescription.Text.Length > 100 Then
                 MessageBox.Show("Description is too long", "Message")
-                Exit Sub
+                Exit Function
             End If
 
             If txtAhrs.Text = "0" Or txtBHrs.Text = "0" Then
                 MessageBox.Show("Hours cannot be zero.", "Message")
-                Exit Sub
+                Exit Function
             End If
 
             ' The "?" placeholders are bound by position, so parameters must be added in the same
@@ -357,19 +357,20 @@ Partial Public Class frmTimeEntry
             cm.Parameters("p20").Value = m_picker.Value.ToShortDateString
             cm.ExecuteNonQuery()
             cm.Parameters.Clear()
+            fp_InsertTEdata = True
         Catch scEx As SqlCeException
+            MsgBox(scEx.Message.ToString, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Error: Time Entry Save")
         Catch ex As Exception
             MsgBox(ex.Message.ToString, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Error: Time Entry Save")
         Finally
-            ' The Exit Sub returns inside the Try also pass through here.
+            ' The Exit Function returns inside the Try also pass through here.
             cm.Dispose()
         End Try
-    End Sub 'fp_InsertTEdata
+    End Function 'fp_InsertTEdata
 
     ''' <summary>
-    ''' Checks run in order and the first hit returns. When exactly one hours box is blank, it is
-    ''' filled from the other and True is returned before the numeric test. The numeric test fails
-    ''' only when neither box is numeric.
+    ''' Checks run in order and the first hit returns. When exactly one hours box is blank and the
+    ''' other numeric, the blank one is filled from the other. Otherwise both must be numeric.
     ''' </summary>
     Private Function fnValidate(ByRef sErr As String) As Boolean
         'Validate required fields and return true/false if successful
@@ -385,14 +386,14 @@ Partial Public Class frmTimeEntry
         ElseIf txtAhrs.Text.Trim = "" And txtBHrs.Text.Trim = "" Then
             sErr = "A-Hrs and B-Hrs can not be blank"
             Return (False)
-        ElseIf txtAhrs.Text.Trim = "" And txtBHrs.Text.Trim <> "" Then
+        ElseIf txtAhrs.Text.Trim = "" And IsNumeric(txtBHrs.Text.Trim) Then
             txtAhrs.Text = txtBHrs.Text
             Return (True)
-        ElseIf txtBHrs.Text.Trim = "" And txtAhrs.Text.Trim <> "" Then
+        ElseIf txtBHrs.Text.Trim = "" And IsNumeric(txtAhrs.Text.Trim) Then
             txtBHrs.Text = txtAhrs.Text
             Return (True)
 
-        ElseIf Not IsNumeric(txtBHrs.Text.Trim) And Not IsNumeric(txtAhrs.Text.Trim) Then
+        ElseIf Not IsNumeric(txtBHrs.Text.Trim) Or Not IsNumeric(txtAhrs.Text.Trim) Then
 
             sErr = "A-Hrs and B-Hrs need to be numeric values."
             Return (False)
@@ -433,7 +434,7 @@ Partial Public Class frmTimeEntry
         Catch scEx As SqlCeException
             MsgBox(scEx.Message.ToString, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "fp_GetTEDetails")
         Finally
-            dr.Close()
+            If dr IsNot Nothing Then dr.Close()
         End Try
     End Sub 'fp_GetTEDetails
 
@@ -676,7 +677,7 @@ Partial Public Class frmTimeEntry
         If Not fnValidate(strErrInfo) Then
             MessageBox.Show(strErrInfo, "BillQuick CE 2008")
         Else
-            fp_InsertTEdata()
+            If Not fp_InsertTEdata() Then Exit Sub
             TEID = 0
             Me.Hide()
         End If
@@ -695,8 +696,8 @@ Partial Public Class frmTimeEntry
 
     ''' <summary>
     ''' TEID 0 inserts a new row; any other value updates that row. TEID is reset because the form
-    ''' is hidden, not closed, so the next showing starts as a new entry. The form hides even when
-    ''' fp_UpdateTERecord stopped on its own checks.
+    ''' is hidden, not closed, so the next showing starts as a new entry. A save refused by its own
+    ''' checks or by the device keeps the form and the entry as they are.
     ''' </summary>
     Private Sub mnuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSave.Click
         Dim strErrInfo As String
@@ -705,12 +706,12 @@ Partial Public Class frmTimeEntry
             MessageBox.Show(strErrInfo, "BillQuick CE 2008")
         ElseIf TEID <> 0 Then
             SentToTE = True
-            fp_UpdateTERecord()
+            If Not fp_UpdateTERecord() Then Exit Sub
             TEID = 0
             Me.Hide()
         Else
             SentToTE = True
-            fp_InsertTEdata()
+            If Not fp_InsertTEdata() Then Exit Sub
             TEID = 0
             Me.Hide()
         End If

@@ -121,7 +121,8 @@ Public Class UpdateAndDeviceScreensTests
     <Fact>
     Public Sub TimeEntrySavedReloadedUpdatedAndDeletedOnTheDevice()
         gp_Device()
-        Assert.Empty(gf_OnUiThread(
+        Assert.Equal({"Error: Time Entry Save: Not enough storage", "BillQuick CE 2008: A-Hrs and B-Hrs need to be numeric values.",
+                      "Message: Description is too long"}, gf_OnUiThread(
             Sub()
                 Dim lfrm_TE As New frmTimeEntry()
                 lfrm_TE.Show()
@@ -132,6 +133,17 @@ Public Class UpdateAndDeviceScreensTests
                 lfrm_TE.cboStartTime.SelectedIndex = 37
                 lfrm_TE.cboEndTime.SelectedIndex = 45
                 lfrm_TE.txtNotes.Text = "Site visit"
+                ' A save that the device refuses, and hours that are no number, keep the entry on screen.
+                gf_ExecuteNonQuery("CREATE TRIGGER TE_Full BEFORE INSERT ON TimeEntry BEGIN SELECT RAISE(ABORT, 'Not enough storage'); END")
+                lfrm_TE.mnuSave.PerformClick()
+                Assert.True(lfrm_TE.Visible)
+                gf_ExecuteNonQuery("DROP TRIGGER TE_Full")
+                lfrm_TE.txtBHrs.Text = ""
+                lfrm_TE.txtAhrs.Text = "2 h"
+                lfrm_TE.mnuSave.PerformClick()
+                Assert.True(lfrm_TE.Visible)
+                Assert.Equal("0", gf_Row("SELECT COUNT(*) FROM TimeEntry"))
+                lfrm_TE.txtAhrs.Text = "2"
                 lfrm_TE.mnuSave.PerformClick()
                 Assert.Equal("1|E01|P100|DES|Design|Harbour Bridge|95|60|2|2|540|660|0|False|True|False|False|False|Site visit",
                              gf_Row("SELECT TEID, EmployeeID, ProjectID, ActivityID, TEDescription, ProjectName, TEBillRate, TECostRate, aHours, TEHours, StartTime, StopTime, TESendStatus, TEPosted, TEBillable, TEXtraWork, IsSub, TEOT, TEMemo FROM TimeEntry"))
@@ -141,10 +153,30 @@ Public Class UpdateAndDeviceScreensTests
                 lfrm_TE.txtNotes.Text = "Site visit, report"
                 lfrm_TE.mnuSave.PerformClick()
                 Assert.Equal("1|Site visit, report|540", gf_Row("SELECT TEID, TEMemo, StartTime FROM TimeEntry"))
+                ' A refused update keeps the entry to mend; one with both times cleared, or shown blank, stores none.
                 lfrm_TE.TEID = 1
                 lfrm_TE.fp_DisplayTEEntry()
+                lfrm_TE.txtDescription.Text = New String("x"c, 101)
+                lfrm_TE.mnuSave.PerformClick()
+                Assert.Equal(1, lfrm_TE.TEID)
+                lfrm_TE.txtDescription.Text = "Design"
+                lfrm_TE.cboStartTime.SelectedIndex = -1
+                lfrm_TE.cboEndTime.SelectedIndex = -1
+                lfrm_TE.txtAhrs.Text = "2"
+                lfrm_TE.mnuSave.PerformClick()
+                lfrm_TE.TEID = 1
+                lfrm_TE.fp_DisplayTEEntry()
+                Assert.Equal({"", "", "2"}, {lfrm_TE.cboStartTime.Text, lfrm_TE.cboEndTime.Text, lfrm_TE.txtAhrs.Text})
+                lfrm_TE.mnuSave.PerformClick()
+                Assert.Equal("1|1|1|2", gf_Row("SELECT TEID, StartTime IS NULL, StopTime IS NULL, aHours FROM TimeEntry"))
+                lfrm_TE.TEID = 1
                 lfrm_TE.mnuDelete.PerformClick()
                 Assert.Equal("", gf_Row("SELECT TEID FROM TimeEntry"))
+                ' The ID after 32767 is 32768.
+                gf_ExecuteNonQuery("INSERT INTO TimeEntry (TEID) VALUES (32767)")
+                lfrm_TE.TEID = 0
+                lfrm_TE.mnuSave.PerformClick()
+                Assert.Equal("32768", gf_Row("SELECT MAX(TEID) FROM TimeEntry"))
                 lfrm_TE.Dispose()
             End Sub))
     End Sub
@@ -152,14 +184,17 @@ Public Class UpdateAndDeviceScreensTests
     <Fact>
     Public Sub ExpenseEntrySavedReloadedAndDeletedOnTheDevice()
         gp_Device()
-        Assert.Empty(gf_OnUiThread(
+        Assert.Equal({"BillQuick CE 2008: Cost and Units need to be numeric values."}, gf_OnUiThread(
             Sub()
                 Dim lfrm_EL As New frmExpLog()
                 lfrm_EL.Show()
                 lfrm_EL.lstEmp.SelectedIndex = 0
                 lfrm_EL.lstProject.SelectedIndex = 0
-                lfrm_EL.txtELUnits.Text = "120"
+                lfrm_EL.txtELUnits.Text = "120 km"
                 lfrm_EL.lstExpense.SelectedIndex = 0
+                lfrm_EL.mnuSave.PerformClick()
+                Assert.Equal("0", gf_Row("SELECT COUNT(*) FROM ExpenseLog"))
+                lfrm_EL.txtELUnits.Text = "120"
                 lfrm_EL.mnuSave.PerformClick()
                 Assert.Equal("1|E01|P100|MIL|Mileage|Harbour Bridge|0.55|66|120|0|True",
                              gf_Row("SELECT ELID, EmployeeID, ProjectID, ExpID, ELDescription, ProjectName, ELCost, ELChgAmt, ELUnits, ELSendStatus, ELBillable FROM ExpenseLog"))
@@ -168,6 +203,10 @@ Public Class UpdateAndDeviceScreensTests
                 Assert.Equal({"MIL", "66"}, {lfrm_EL.txtExpense.Text, lfrm_EL.txtELChgAmt.Text})
                 lfrm_EL.mnuDelete.PerformClick()
                 Assert.Equal("", gf_Row("SELECT ELID FROM ExpenseLog"))
+                ' The ID after 32767 is 32768.
+                gf_ExecuteNonQuery("INSERT INTO ExpenseLog (ELID) VALUES (32767)")
+                lfrm_EL.mnuSave.PerformClick()
+                Assert.Equal("32768", gf_Row("SELECT MAX(ELID) FROM ExpenseLog"))
                 lfrm_EL.Dispose()
             End Sub))
     End Sub
