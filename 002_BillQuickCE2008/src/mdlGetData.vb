@@ -617,9 +617,9 @@ gTETaxes:
                         End If
 
                         l_Row("ELChgAmt") = CDbl(objMain.fs_chgAmt)
-                        ' A missing unit count is taken as 1, so the charge below is the cost with
-                        ' markup rather than zero.
-                        If Not IsDBNull(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELUnits")) Then
+                        ' A missing unit count, null or the empty text that the device screen saves,
+                        ' is taken as 1, so the charge below is the cost with markup rather than zero.
+                        If Trim$(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELUnits") & "") <> "" Then
                             l_Row("ELUnits") = l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELUnits")
                         Else
                             l_Row("ELUnits") = 1

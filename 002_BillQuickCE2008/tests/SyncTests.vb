@@ -188,7 +188,8 @@ Public Class SyncTests
             " (4, 'EMP2', 'P1', 'X2', 'Not mine', 'Bridge', '25', '25', '1', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
             " (5, 'EMP1', 'P1', 'MILAGE', 'Typo', 'Bridge', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
             " (6, 'EMP1', 'P9', 'X1', 'Gone', 'Pier', '20', '20', '1', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
-            " (7, 'EMP1', 'P3', 'X1', 'Miles road', 'Road', '0.5', '5', '10', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
+            " (7, 'EMP1', 'P3', 'X1', 'Miles road', 'Road', '0.5', '5', '10', 1, NULL, 0, 1, 0, 0, NULL, '12/15/2026')," &
+            " (8, 'EMP1', 'P1', 'X2', 'Parking', 'Bridge', '25', '', '', 0, NULL, 0, 1, 0, 0, NULL, '12/15/2026');")
         gp_Desktop("INSERT INTO FeeScheduleDetailExp (FSExpID, ExpID, EmployeeID, ExpCost) VALUES ('FSE1', 'X1', 'EMP1', 0.6);")
 
         Dim ls_Boxes As List(Of String) = fp_Sync(
@@ -201,14 +202,16 @@ Public Class SyncTests
 
         Assert.Empty(ls_Boxes)
         ' 1: cost x units, marked up 10% and taxed 10% by the expense; 3: cost and markup from the
-        ' project's expense fee schedule; 7: cost and taxes (none) from it, its markup being empty the expense's
+        ' project's expense fee schedule; 7: cost and taxes (none) from it, its markup being empty the expense's;
+        ' 8, saved on the device without units, counts one unit
         Assert.Equal("EMP1|P1|X1|Miles|12/14/2026 00:00:00|True|20|72.6|3|Trip|True|True|10|10|True|False / " &
+                     "EMP1|P1|X2|Parking|12/15/2026 00:00:00|True|25|25|1||False|False|0|0|False|True / " &
                      "EMP1|P3|X1|Miles road|12/15/2026 00:00:00|True|0.6|6.6|10||False|True|0|10|False|False / " &
                      "EMP1|P3|X2|Meals|12/15/2026 00:00:00|True|30|72|2||False|False|0|20|False|True",
                      gf_Rows("SELECT EmployeeID, ProjectID, ExpID, ELDescription, ELDate, ELBillable, ELcost, ELChgAmt, ELUnits," &
                              " ELMemo, ELMemoFlag, Reimbursable, ELTax1, ELMarkup, ELTaxFlag, IsProduct FROM ExpenseLog WHERE ELID LIKE '%-%-%-%-%' ORDER BY ProjectID, ExpID"))
         ' sent ones marked '1', the rejected ones (2, completed project; 5, 6 unknown expense, project) 'F'; another user's stays unsent
-        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F / 7|1", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
+        Assert.Equal("1|1 / 2|F / 3|1 / 4| / 5|F / 6|F / 7|1 / 8|1", gf_Rows("SELECT ELID, ELSendStatus FROM ExpenseLog ORDER BY ELID", True))
     End Sub
 
     ''' <summary>The device's master tables after a sync, one "table: rows" line each.</summary>
