@@ -178,11 +178,11 @@ Partial Public Class FrmStartUp
         gp_cnGlobal(True)
         sAccessString_Custom = " SELECT COUNT(*)"
         sAccessString_Custom = sAccessString_Custom & " FROM WebUsers"
-        sAccessString_Custom = sAccessString_Custom & " WHERE (((WebUsers.EmployeeID)=?) AND ((WebUsers.Misc1) Like ?));" 'ENT-1827
+        sAccessString_Custom = sAccessString_Custom & " WHERE (((WebUsers.EmployeeID)=?) AND ((WebUsers.Misc1)=?));" 'ENT-1827
         gp_cnGlobal(True)
         cmdTemp = New OleDbCommand(sAccessString_Custom, cnGlobal)
         cmdTemp.Parameters.AddWithValue("EmployeeID", gs_TempUserID)
-        cmdTemp.Parameters.AddWithValue("Misc1", "CE08%")
+        cmdTemp.Parameters.AddWithValue("Misc1", gs_ProdCode & "")
         Dim oRes As Object
         oRes = cmdTemp.ExecuteScalar
         iHitCount = oRes
