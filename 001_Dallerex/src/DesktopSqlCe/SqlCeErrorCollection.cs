@@ -12,7 +12,7 @@ namespace Dallerex.DesktopSqlCe
 		{
 			if( msg.Length > 0 )
 			{
-				// The layout is a count, then per error: HRESULT, error count, source, message,
+				// The layout is a count, then per error: HRESULT, native error, message, source,
 				// three ints and three strings. Reads must follow this order exactly.
 				int nItems = msg.ReadInt32();
 
@@ -27,9 +27,9 @@ namespace Dallerex.DesktopSqlCe
 
 					// Read in SqleError data
 					int iHResult		= msg.ReadInt32();
-					int iErrorCount		= msg.ReadInt32();
-					string	strSource	= msg.ReadString();
+					int iNativeError	= msg.ReadInt32();
 					string	strMessage	= msg.ReadString();
+					string	strSource	= msg.ReadString();
 
 					// Read NativeV3
 					for( int i = 0; i<3;i++)
@@ -43,7 +43,7 @@ namespace Dallerex.DesktopSqlCe
 						arrNativeV3String[i] = msg.ReadString();
 					}
 					
-					SqlCeError		err = new SqlCeError( iHResult, iErrorCount, strSource, strMessage, arrNativeV3, arrNativeV3String );
+					SqlCeError		err = new SqlCeError( iHResult, iNativeError, strMessage, strSource, arrNativeV3, arrNativeV3String );
 					Add( err );
 				}
 			}
