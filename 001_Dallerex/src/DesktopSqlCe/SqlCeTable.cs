@@ -287,8 +287,8 @@ namespace Dallerex.DesktopSqlCe
 				{
 					int					iCurKey = nOffset + RawFkySize * i;
 					string				keyName = "";
-					string				tableName;
-					string				colName;
+					string				pkColName;
+					string				fkColName;
 
 					keyName = SqlCeConvert.GetString( data, iCurKey, 256 );
 
@@ -305,7 +305,7 @@ namespace Dallerex.DesktopSqlCe
 
 					// Moves to fixed field positions inside the same record.
 					iCurKey += 1290;
-					tableName = SqlCeConvert.GetString( data, iCurKey, 256 );
+					pkColName = SqlCeConvert.GetString( data, iCurKey, 256 );
 					
 					// The referenced table's columns are needed for the lookup below. This may
 					// cause another LoadSchema call on a different table.
@@ -315,12 +315,12 @@ namespace Dallerex.DesktopSqlCe
 						key.RefTable.LoadSchema();
 					}
 					
-					key.PKColumns.Add( key.RefTable.Columns[ tableName ] );
+					key.PKColumns.Add( key.RefTable.Columns[ pkColName ] );
 					
 					iCurKey += 258;
-					colName = SqlCeConvert.GetString( data, iCurKey, 256 );
+					fkColName = SqlCeConvert.GetString( data, iCurKey, 256 );
 					
-					key.FKColumns.Add( key.Table.Columns[ colName ] );
+					key.FKColumns.Add( key.Table.Columns[ fkColName ] );
 				}
 			}
 		}
