@@ -27,7 +27,7 @@ namespace Dallerex.DesktopSqlCe
 		public CeFlashBrowser(Pipe pipe)
 		{
 			// 544 bytes per record: a 520-byte path of 260 UTF-16 chars, then three 8-byte values.
-			const int		m_nSize	= 544; // based on FlashInfo definition
+			const int		nRecordSize	= 544; // based on FlashInfo definition
 			
 			pipe.Write( CommandCode.BrowseFlash );
 
@@ -46,10 +46,10 @@ namespace Dallerex.DesktopSqlCe
 					{
 						// For card 1 the path starts at 548 and the three values at 1068, 1076 and
 						// 1084. Trailing NULs are trimmed.
-						m_arrFlashInfo[i].m_strFlashPath		= Encoding.Unicode.GetString(msg.Data, i*m_nSize + 4, 260 * 2).TrimEnd(new char[] {'\0'});
-						m_arrFlashInfo[i].m_nFreeCallerBytes	= BitConverter.ToInt64(msg.Data, i*m_nSize + 260*2+4);
-						m_arrFlashInfo[i].m_nTotalBytes		= BitConverter.ToInt64(msg.Data, i*m_nSize + 260*2+8+4);
-						m_arrFlashInfo[i].m_nTotalFreeBytes	= BitConverter.ToInt64(msg.Data, i*m_nSize + 260*2+16+4);
+						m_arrFlashInfo[i].m_strFlashPath		= Encoding.Unicode.GetString(msg.Data, i*nRecordSize + 4, 260 * 2).TrimEnd(new char[] {'\0'});
+						m_arrFlashInfo[i].m_nFreeCallerBytes	= BitConverter.ToInt64(msg.Data, i*nRecordSize + 260*2+4);
+						m_arrFlashInfo[i].m_nTotalBytes		= BitConverter.ToInt64(msg.Data, i*nRecordSize + 260*2+8+4);
+						m_arrFlashInfo[i].m_nTotalFreeBytes	= BitConverter.ToInt64(msg.Data, i*nRecordSize + 260*2+16+4);
 					}
 				}
 			}

@@ -60,26 +60,25 @@ namespace Dallerex.DesktopSqlCe
 			// (128 UTF-16 chars) each, at offsets 0 and 258. The type is a 16-bit value at 516,
 			// flags at 520, then the remaining fields up to the row-guid int at 548. Offsets 256,
 			// 518 and 538 are skipped. NULs are trimmed from both ends.
-			int index = iIndex;
-			m_strName = Encoding.Unicode.GetString(data, index, 256).Trim(new char[]{(char)0});
-			m_strDefault = Encoding.Unicode.GetString(data, index + 258, 256).Trim(new char[]{(char)0});
-			short pType = BitConverter.ToInt16(data, index + 516);
-			m_dwFlags = BitConverter.ToUInt32(data, index + 520);
-			m_nSize = BitConverter.ToInt32(data, index + 524);
-			m_nOrdinal = BitConverter.ToInt32(data, index + 528);
-			m_nPrecision = BitConverter.ToInt16(data, index + 532);
-			m_nScale = BitConverter.ToInt16(data, index + 534);
-			m_bIdentity = (BitConverter.ToInt16(data, index + 536) != 0);
-			m_nSeed = BitConverter.ToInt32(data, index + 540);
-			m_nIncr = BitConverter.ToInt32(data, index + 544);
-			m_bRowGuid = (BitConverter.ToInt32(data, index + 548) != 0);
+			m_strName = Encoding.Unicode.GetString(data, iIndex, 256).Trim(new char[]{(char)0});
+			m_strDefault = Encoding.Unicode.GetString(data, iIndex + 258, 256).Trim(new char[]{(char)0});
+			short nType = BitConverter.ToInt16(data, iIndex + 516);
+			m_dwFlags = BitConverter.ToUInt32(data, iIndex + 520);
+			m_nSize = BitConverter.ToInt32(data, iIndex + 524);
+			m_nOrdinal = BitConverter.ToInt32(data, iIndex + 528);
+			m_nPrecision = BitConverter.ToInt16(data, iIndex + 532);
+			m_nScale = BitConverter.ToInt16(data, iIndex + 534);
+			m_bIdentity = (BitConverter.ToInt16(data, iIndex + 536) != 0);
+			m_nSeed = BitConverter.ToInt32(data, iIndex + 540);
+			m_nIncr = BitConverter.ToInt32(data, iIndex + 544);
+			m_bRowGuid = (BitConverter.ToInt32(data, iIndex + 548) != 0);
 			
 			bool bIsFixedLen = ((m_dwFlags & (uint)ColumnFlags.DBCOLUMNFLAGS_ISFIXEDLENGTH) != 0);
 			bool bIsLongData = ((m_dwFlags & (uint)ColumnFlags.DBCOLUMNFLAGS_ISLONG) != 0);
 
 			// The cast through ushort keeps the bit pattern of type codes above 0x7FFF.
 			// Fixed-length and long-data flags are passed along because they affect the type.
-			m_type = new SqlCeColumnType((OleDbType)(ushort)pType, bIsFixedLen, bIsLongData);
+			m_type = new SqlCeColumnType((OleDbType)(ushort)nType, bIsFixedLen, bIsLongData);
 		}
 
 		/// <summary>

@@ -59,12 +59,12 @@ namespace Dallerex.DesktopSqlCe
       {
         // Takes the values from the schema-table row of the source column. ColumnSize values above
         // 8192 give Size 0, which leaves the size unset.
-        int nCol = (int)row["ColumnSize"];
+        int nColumnSize = (int)row["ColumnSize"];
         ceParam.SqlDbType = (SqlDbType)row["ProviderType"];
         ceParam.IsNullable = (bool)row["AllowDBNull"];
         ceParam.Scale = (byte)(int)row["NumericScale"];
         ceParam.Precision = (byte)(int)row["NumericPrecision"];
-        ceParam.Size = nCol <= 8192 ? nCol : 0;
+        ceParam.Size = nColumnSize <= 8192 ? nColumnSize : 0;
       }
     }
 

@@ -19,29 +19,29 @@ namespace Dallerex.DesktopSqlCe
 		public static byte[] GetBytes(DateTime dt)
 		{
 			byte[] res = new byte[16];
-			byte[] day;
+			byte[] part;
 
-			day = BitConverter.GetBytes((short)dt.Year);
-			day.CopyTo(res, 0);
+			part = BitConverter.GetBytes((short)dt.Year);
+			part.CopyTo(res, 0);
 
-			day = BitConverter.GetBytes((short)dt.Month);
-			day.CopyTo(res, 2);
+			part = BitConverter.GetBytes((short)dt.Month);
+			part.CopyTo(res, 2);
 
-			day = BitConverter.GetBytes((short)dt.Day);
-			day.CopyTo(res, 4);
+			part = BitConverter.GetBytes((short)dt.Day);
+			part.CopyTo(res, 4);
 
-			day = BitConverter.GetBytes((short)dt.Hour);
-			day.CopyTo(res, 6);
+			part = BitConverter.GetBytes((short)dt.Hour);
+			part.CopyTo(res, 6);
 
-			day = BitConverter.GetBytes((short)dt.Minute);
-			day.CopyTo(res, 8);
+			part = BitConverter.GetBytes((short)dt.Minute);
+			part.CopyTo(res, 8);
 
-			day = BitConverter.GetBytes((short)dt.Second);
-			day.CopyTo(res, 10);
+			part = BitConverter.GetBytes((short)dt.Second);
+			part.CopyTo(res, 10);
 
 			// The literal 0 is an int, so this writes four bytes and fills offsets 12 to 15.
-			day = BitConverter.GetBytes(0);
-			day.CopyTo(res, 12);
+			part = BitConverter.GetBytes(0);
+			part.CopyTo(res, 12);
 
 			return res;
 		}

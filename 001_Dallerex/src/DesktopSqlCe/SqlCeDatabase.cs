@@ -595,17 +595,17 @@ namespace Dallerex.DesktopSqlCe
 
 		public bool AlterIdentity(string strTable, string strColumn, int nSeed, int nIncrement)
 		{
-			ALTERIDENTITY params1 = new ALTERIDENTITY();
+			ALTERIDENTITY alterIdentity = new ALTERIDENTITY();
 
-			params1.iIndex = -1;
-			params1.nType = 0;
-			params1.strTableName = strTable;
-			params1.strColumnName = strColumn;
-			params1.nSeed = nSeed;
-			params1.nIncr = nIncrement;
+			alterIdentity.iIndex = -1;
+			alterIdentity.nType = 0;
+			alterIdentity.strTableName = strTable;
+			alterIdentity.strColumnName = strColumn;
+			alterIdentity.nSeed = nSeed;
+			alterIdentity.nIncr = nIncrement;
 
 			Select();
-			return SqlCeApi.TableSetIdentity(m_pipe.PipePtr, ref params1);
+			return SqlCeApi.TableSetIdentity(m_pipe.PipePtr, ref alterIdentity);
 
 		}
 

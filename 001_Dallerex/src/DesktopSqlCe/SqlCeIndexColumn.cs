@@ -42,26 +42,26 @@ namespace Dallerex.DesktopSqlCe
 		public SqlCeIndexColumn( SqlCeIndex index, byte[] data, int iIndex )
 		{
 			string	name;
-			string	str;
+			string	strColumnName;
 			char[]	trimChars = new char[ 1 ];
 
 			m_index = index;
 
 			name = System.Text.Encoding.Unicode.GetString( data, iIndex + 2 * 129, 256 );
 
-			str = name.TrimEnd( trimChars );
+			strColumnName = name.TrimEnd( trimChars );
 
 			m_nOrdinal = BitConverter.ToInt32( data, iIndex + 524 + sizeof( int ) );
 			m_nCollation = ( Collation )( Int16 )BitConverter.ToInt16( data, iIndex + 528 + sizeof( int ) );
 
 			SqlCeTable		table = index.Table;
-			if ( table.Columns.Contains( str ) )
+			if ( table.Columns.Contains( strColumnName ) )
 			{
-				m_column = table.Columns[ str ];
+				m_column = table.Columns[ strColumnName ];
 			}
 			else
 			{
-				throw new InvalidOperationException( "Invalid column name: " + str );
+				throw new InvalidOperationException( "Invalid column name: " + strColumnName );
 			}
 		}
 

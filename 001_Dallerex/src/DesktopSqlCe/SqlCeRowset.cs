@@ -381,9 +381,9 @@ namespace Dallerex.DesktopSqlCe
 		{
 			// Returns -1 for an unknown name. The name-based setters and GetObject turn that into
 			// IndexOutOfRangeException.
-			int nColumns = -1;
-			if(SqlCeApi.GetColumnNo(m_pRowset, strColName, out nColumns))
-				return nColumns;
+			int iColumn = -1;
+			if(SqlCeApi.GetColumnNo(m_pRowset, strColName, out iColumn))
+				return iColumn;
 
 			return -1;
 		}

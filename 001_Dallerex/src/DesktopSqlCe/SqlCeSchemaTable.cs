@@ -115,7 +115,7 @@ namespace Dallerex.DesktopSqlCe
 					// Is this col fixed length?
 					bool	bIsFixedLength = ( ( uFlags & (uint)Dallerex.Data.ColumnFlags.IsFixedLength) == 0 ? false : true);
 					// IS this col nullable
-					bool	bIsNull = ( ( uFlags & (uint) Dallerex.Data.ColumnFlags.MayBeNull) == 0 ? false : true);
+					bool	bIsNullable = ( ( uFlags & (uint) Dallerex.Data.ColumnFlags.MayBeNull) == 0 ? false : true);
 					// Is this col key
 					bool	bIsKey = ( ( uFlags & (uint) Dallerex.Data.ColumnFlags.IsKey) == 0 ? false : true);
 					// Is this col rowversion
@@ -142,7 +142,7 @@ namespace Dallerex.DesktopSqlCe
 					row[7]	= strMapping;											// BaseColumnName
 					row[8]	= strCurTable;											// BaseTableName
 					row[9]	= colType.Type;											// DataType
-					row[10]	= bIsNull;												// AllowDBNull
+					row[10]	= bIsNullable;												// AllowDBNull
 					row[11]	= colType.SqlDbType;									// ProviderType / DbType
 					// Columns 13, 14, 15 and 18 are left unset here and are filled in by the pass
 					// over the database schema below.
