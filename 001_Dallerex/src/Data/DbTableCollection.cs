@@ -226,7 +226,7 @@ namespace Dallerex.Data
 
 		public IEnumerator GetEnumerator()
 		{
-			return ( IEnumerator )m_dbTables.GetEnumerator();
+			return m_dbTables.GetEnumerator();
 		}
 		#endregion
 	}

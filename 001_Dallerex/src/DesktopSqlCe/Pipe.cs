@@ -480,7 +480,7 @@ namespace Dallerex.DesktopSqlCe
     /// </summary>
     public int ErrorCount
     {
-      get { return (int)SqlCeApi.PipeCountErrors(m_pPipe); }
+      get { return SqlCeApi.PipeCountErrors(m_pPipe); }
     }
 
     /// <summary>
@@ -488,7 +488,7 @@ namespace Dallerex.DesktopSqlCe
     /// </summary>
     public int MessageCount
     {
-      get { return (int)SqlCeApi.PipeCountCommands(m_pPipe); }
+      get { return SqlCeApi.PipeCountCommands(m_pPipe); }
     }
 
     /// <summary>

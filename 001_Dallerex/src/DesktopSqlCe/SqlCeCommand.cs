@@ -270,7 +270,7 @@ namespace Dallerex.DesktopSqlCe
     {
       SqlCeParameter param = new SqlCeParameter();
 
-      return (DbParameter)param;
+      return param;
     }
 
 		/// <summary>

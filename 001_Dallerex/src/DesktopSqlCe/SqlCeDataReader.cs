@@ -279,7 +279,7 @@ namespace Dallerex.DesktopSqlCe
 			{
 				return (bool)m_row[i];
 			}
-			return (bool)m_rowset.GetBoolean(i + 1);
+			return m_rowset.GetBoolean(i + 1);
 		}
 
 		public override Guid GetGuid(int i)
@@ -315,7 +315,7 @@ namespace Dallerex.DesktopSqlCe
 			{
 				return (byte)m_row[i];
 			}
-			return (byte)m_rowset.GetByte(i + 1);
+			return m_rowset.GetByte(i + 1);
 		}
 
 		public override decimal GetDecimal(int i)
@@ -342,7 +342,7 @@ namespace Dallerex.DesktopSqlCe
 			{
 				return (string)m_row[i];
 			}
-			return (string)m_rowset.GetString(i + 1);
+			return m_rowset.GetString(i + 1);
 		}
 
 		public override char GetChar(int i)
@@ -351,7 +351,7 @@ namespace Dallerex.DesktopSqlCe
 			{
 				return (char)m_row[i];
 			}
-			return (char)m_rowset.GetChar(i + 1);
+			return m_rowset.GetChar(i + 1);
 		}
 
 		public override Int16 GetInt16(int i)

@@ -52,7 +52,7 @@ namespace Dallerex.DesktopSqlCe
 			strColumnName = name.TrimEnd( trimChars );
 
 			m_nOrdinal = BitConverter.ToInt32( data, iIndex + 524 + sizeof( int ) );
-			m_nCollation = ( Collation )( Int16 )BitConverter.ToInt16( data, iIndex + 528 + sizeof( int ) );
+			m_nCollation = ( Collation )BitConverter.ToInt16( data, iIndex + 528 + sizeof( int ) );
 
 			SqlCeTable		table = index.Table;
 			if ( table.Columns.Contains( strColumnName ) )

@@ -463,7 +463,7 @@ namespace Dallerex.DesktopSqlCe
 				return;
 			}
 
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 
 			// The value is converted to the column's declared type before it is written.
@@ -523,7 +523,7 @@ namespace Dallerex.DesktopSqlCe
                 // collection, and its ordinal minus one when there is none. Ordinal 3 reads
                 // m_arrCol[3] with a bookmark and m_arrCol[2] without.
                 int nColumn = (HasBookmark)?0:1;
-				SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+				SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 				OleDbType type = rcCol.Type.OleDbType;
 				
 				int iLen = SqlCeApi.GetColumnLenI(m_pRowset, iColumn);
@@ -708,7 +708,7 @@ namespace Dallerex.DesktopSqlCe
             int nColumn = (HasBookmark)? 0 : 1;
 			// Uses the same ordinal-to-position rule as GetValue. The declared column type picks
 			// how the raw bytes are read.
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -740,7 +740,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -769,7 +769,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -802,7 +802,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -829,7 +829,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -867,7 +867,7 @@ namespace Dallerex.DesktopSqlCe
 			// all conversions are safe)
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -960,7 +960,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -989,7 +989,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
 			int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1018,7 +1018,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1026,19 +1026,19 @@ namespace Dallerex.DesktopSqlCe
 			{
 				case OleDbType.DBDATE:
 					return new DateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
 					// A time of day takes the date SQL Server gives a time alone, 1 January 1900.
 					return new DateTime(
 						1900, 1, 1,
-						(int)BitConverter.ToInt16(data,0),
+						BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIMESTAMP:
 					return new DateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4),
 						BitConverter.ToInt16(data,6),
@@ -1055,7 +1055,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1063,18 +1063,18 @@ namespace Dallerex.DesktopSqlCe
 			{
 				case OleDbType.DBDATE:
 					return new SqlDateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
 					return new SqlDateTime(
 						1900, 1, 1,
-						(int)BitConverter.ToInt16(data,0),
+						BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIMESTAMP:
 					return new SqlDateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4),
 						BitConverter.ToInt16(data,6),
@@ -1324,7 +1324,7 @@ namespace Dallerex.DesktopSqlCe
 
 				for(iCol = 0; iCol < iMax; iCol++)
 				{
-					SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iCol];
+					SqlCeColumn rcCol = m_arrCol[iCol];
 
 					if(iCol == 0 && HasBookmark)
 						rcCol.Name = "*";
@@ -1400,7 +1400,7 @@ namespace Dallerex.DesktopSqlCe
 			
 			for(iCol = 0; iCol < iMax; iCol++)
 			{
-				SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iCol];
+				SqlCeColumn rcCol = m_arrCol[iCol];
 				int iColumn = rcCol.Ordinal;
                 
 				// Null columns are left unset, so the new row keeps the column's default value,
