@@ -219,14 +219,14 @@ namespace Dallerex.Data
 		{
 			get
 			{
-				return ((m_dwFlags & 0x20u) != 0);
+				return ((m_dwFlags & (uint)ColumnFlags.IsNullable) != 0);
 			}
 			set
 			{
 				if(value)
-					m_dwFlags |= 0x20u;
+					m_dwFlags |= (uint)ColumnFlags.IsNullable;
 				else
-					m_dwFlags &= ~0x20u;
+					m_dwFlags &= ~(uint)ColumnFlags.IsNullable;
 			}
 		}
 
@@ -249,7 +249,7 @@ namespace Dallerex.Data
 		{
 			get
 			{
-				return ((m_dwFlags & 0x8000u) != 0);
+				return ((m_dwFlags & (uint)ColumnFlags.IsKey) != 0);
 			}
 		}
 

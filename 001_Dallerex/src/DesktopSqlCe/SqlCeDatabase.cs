@@ -85,18 +85,18 @@ namespace Dallerex.DesktopSqlCe
 		/// </summary>
 		private void PropDefaults()
 		{
-			m_dbProps.nEncryptMode		= (int)0;
-			m_dbProps.nAutoShrink		= (int)60;
-			m_dbProps.nBufferMax		= (int)640;
-			m_dbProps.nCommitMode		= (int)0;
-			m_dbProps.nDatabaseMax		= (int)128;
-			m_dbProps.nFlushInterval	= (int)10;
-			m_dbProps.nLocale			= (int)0;
-			m_dbProps.nLockEscalation	= (int)100;
-			m_dbProps.nLockTimeout		= (int)2000;
-			m_dbProps.nTempFileMax		= (int)128;
-			m_dbProps.nVersion			= (int)0;
-			m_dbProps.nInitMode			= (int)3;
+			m_dbProps.nEncryptMode		= (int)SqlCeEncryptionMode.None;
+			m_dbProps.nAutoShrink		= 60;
+			m_dbProps.nBufferMax		= 640;
+			m_dbProps.nCommitMode		= (int)SqlCeTransactionCommitMode.Deferred;
+			m_dbProps.nDatabaseMax		= 128;
+			m_dbProps.nFlushInterval	= 10;
+			m_dbProps.nLocale			= 0;
+			m_dbProps.nLockEscalation	= 100;
+			m_dbProps.nLockTimeout		= 2000;
+			m_dbProps.nTempFileMax		= 128;
+			m_dbProps.nVersion			= (int)SqlCeVersion.Default;
+			m_dbProps.nInitMode			= (int)SqlCeDatabaseInitMode.ReadWrite;
 			m_dbProps.strFileName		= "";
 			m_dbProps.strPassword		= "";
 			m_dbProps.strTempPath		= "";

@@ -359,7 +359,7 @@ namespace Dallerex.DesktopSqlCe
 			// get info for column 'iColumn', store in rcData
 			COLUMNDATA rcData;
 			if(SqlCeApi.GetColumnDataI(m_pRowset, iColumn, out rcData))
-				bRetVal = rcData.dbStatus == 3;
+				bRetVal = rcData.dbStatus == (uint)ColumnStatus.IsNull;
 
 			return bRetVal;
 		}
@@ -371,7 +371,7 @@ namespace Dallerex.DesktopSqlCe
 			// get info for column named 'sColName', store in rcData
 			COLUMNDATA rcData;
 			if(SqlCeApi.GetColumnDataN(m_pRowset, strColName, out rcData))
-				bRetVal = rcData.dbStatus == 3;
+				bRetVal = rcData.dbStatus == (uint)ColumnStatus.IsNull;
 
 			return bRetVal;
 		}
@@ -457,7 +457,7 @@ namespace Dallerex.DesktopSqlCe
 			// bytes are written.
 			if(objVal == DBNull.Value || objVal == null)
 			{
-				if(SqlCeApi.SetColumnStatusI(m_pRowset, iColumn, 3) == 0)
+				if(SqlCeApi.SetColumnStatusI(m_pRowset, iColumn, (int)ColumnStatus.IsNull) == 0)
 					throw new ArgumentOutOfRangeException("iColumn");
 
 				return;
@@ -1189,7 +1189,7 @@ namespace Dallerex.DesktopSqlCe
 				// order. Each value is converted to the type of its index column.
 				if(index[iCol] == null || index[iCol] == DBNull.Value)
 				{
-					result = SqlCeApi.SetSeekStatusI(m_pRowset, 3); // DB_NULLVALUE
+					result = SqlCeApi.SetSeekStatusI(m_pRowset, (uint)ColumnStatus.IsNull);
 				}
 				else
 				{
