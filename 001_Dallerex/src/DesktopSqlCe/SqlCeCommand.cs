@@ -141,9 +141,7 @@ namespace Dallerex.DesktopSqlCe
 
     public SqlCeParameter CreateParameter()
     {
-      SqlCeParameter param = new SqlCeParameter();
-
-      return param;
+      return new SqlCeParameter();
     }
 
     public SqlCeConnection Connection
@@ -268,9 +266,7 @@ namespace Dallerex.DesktopSqlCe
 		/// </summary>
     protected override DbParameter CreateDbParameter()
     {
-      SqlCeParameter param = new SqlCeParameter();
-
-      return param;
+      return new SqlCeParameter();
     }
 
 		/// <summary>

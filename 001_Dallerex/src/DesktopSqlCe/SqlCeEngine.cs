@@ -30,8 +30,7 @@ namespace Dallerex.DesktopSqlCe
 
 					if ( in_msg.CommandCode == CommandCode.Error )
 					{
-						SqlCeException	x = new SqlCeException( in_msg );
-						throw x;
+						throw new SqlCeException( in_msg );
 					}
 					if ( in_msg.CommandCode != CommandCode.Ok )
 					{
@@ -59,8 +58,7 @@ namespace Dallerex.DesktopSqlCe
 
 					if ( in_msg.CommandCode == CommandCode.Error )
 					{
-						SqlCeException	x = new SqlCeException( in_msg );
-						throw x;
+						throw new SqlCeException( in_msg );
 					}
 					if ( in_msg.CommandCode != CommandCode.Ok )
 					{
