@@ -26,42 +26,6 @@
 #define DB_E_INTEGRITYVIOLATION ((int)0x80040E2F)
 #define DB_E_NOTABLE            ((int)0x80040E37)
 
-/* --------------------------------------------- fallbacks until dssce_sql.c provides these */
-
-__attribute__((weak)) char *sqlce_rewrite(sqlite3 *db, const char *sql)
-{
-	(void)db; (void)sql;
-	return NULL;
-}
-
-__attribute__((weak)) int sqlce_exec_special(sqlite3 *db, const char *sql, char **errmsg)
-{
-	(void)db; (void)sql; (void)errmsg;
-	return -1;
-}
-
-__attribute__((weak)) int sqlce_table_list(sqlite3 *db, unsigned char **out, int *len)
-{
-	sqlite3_stmt *st;
-	Buf b = { 0 };
-	int n = 0;
-	buf_i32(&b, 0);
-	buf_i32(&b, 0);
-	if (sqlite3_prepare_v2(db, "SELECT name FROM sqlite_master WHERE type='table' AND name NOT LIKE 'sqlite_%' ORDER BY name", -1, &st, NULL) == SQLITE_OK) {
-		while (sqlite3_step(st) == SQLITE_ROW) {
-			uint16_t rec[132];
-			dssce_put_wstr(rec, 132, (const char *)sqlite3_column_text(st, 0));
-			buf_put(&b, rec, 264);
-			n++;
-		}
-		sqlite3_finalize(st);
-	}
-	memcpy(b.d, &n, 4);
-	*out = b.d;
-	*len = b.len;
-	return 0;
-}
-
 /* ---------------------------------------------------------------------------------- databases */
 
 typedef struct Db {

@@ -768,7 +768,7 @@ static void index_records(Buf *b, int *n, sqlite3_stmt *cols, const char *name, 
 }
 
 /* The 523 payload: a header of six int32 (count and offset of columns, indexes, foreign keys),
-   then the 552-byte column, 536-byte index and 1812-byte foreign-key records (notes 3.1). */
+   then the 552-byte column, 536-byte index and 1812-byte foreign-key records. */
 static int schema_info(sqlite3 *db, const char *tbl_in, Buf *out, char **err)
 {
 	Table T;
