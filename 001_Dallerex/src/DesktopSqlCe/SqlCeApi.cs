@@ -161,7 +161,7 @@ namespace Dallerex.DesktopSqlCe
         internal static extern int PipeCopyFile(HANDLE pPipe, string strExisting, string strNew, int bFailIfExists);
 
         [DllImport("dssce.dll", CharSet = CharSet.Unicode)]
-        internal static extern int PipeDeleteFile(HANDLE pPipe, string stFileName);
+        internal static extern int PipeDeleteFile(HANDLE pPipe, string strFileName);
 
         /// <summary>
         /// PIPEVERSION is returned by out pointer and has the same layout rule. Comparing it with
