@@ -359,7 +359,7 @@ namespace Dallerex.DesktopSqlCe
 			// get info for column 'iColumn', store in rcData
 			COLUMNDATA rcData;
 			if(SqlCeApi.GetColumnDataI(m_pRowset, iColumn, out rcData))
-				bRetVal = rcData.dbStatus == 3;
+				bRetVal = rcData.dbStatus == (uint)ColumnStatus.IsNull;
 
 			return bRetVal;
 		}
@@ -371,7 +371,7 @@ namespace Dallerex.DesktopSqlCe
 			// get info for column named 'sColName', store in rcData
 			COLUMNDATA rcData;
 			if(SqlCeApi.GetColumnDataN(m_pRowset, strColName, out rcData))
-				bRetVal = rcData.dbStatus == 3;
+				bRetVal = rcData.dbStatus == (uint)ColumnStatus.IsNull;
 
 			return bRetVal;
 		}
@@ -381,9 +381,9 @@ namespace Dallerex.DesktopSqlCe
 		{
 			// Returns -1 for an unknown name. The name-based setters and GetObject turn that into
 			// IndexOutOfRangeException.
-			int nColumns = -1;
-			if(SqlCeApi.GetColumnNo(m_pRowset, strColName, out nColumns))
-				return nColumns;
+			int iColumn = -1;
+			if(SqlCeApi.GetColumnNo(m_pRowset, strColName, out iColumn))
+				return iColumn;
 
 			return -1;
 		}
@@ -457,13 +457,13 @@ namespace Dallerex.DesktopSqlCe
 			// bytes are written.
 			if(objVal == DBNull.Value || objVal == null)
 			{
-				if(SqlCeApi.SetColumnStatusI(m_pRowset, iColumn, 3) == 0)
+				if(SqlCeApi.SetColumnStatusI(m_pRowset, iColumn, (int)ColumnStatus.IsNull) == 0)
 					throw new ArgumentOutOfRangeException("iColumn");
 
 				return;
 			}
 
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 
 			// The value is converted to the column's declared type before it is written.
@@ -523,7 +523,7 @@ namespace Dallerex.DesktopSqlCe
                 // collection, and its ordinal minus one when there is none. Ordinal 3 reads
                 // m_arrCol[3] with a bookmark and m_arrCol[2] without.
                 int nColumn = (HasBookmark)?0:1;
-				SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+				SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 				OleDbType type = rcCol.Type.OleDbType;
 				
 				int iLen = SqlCeApi.GetColumnLenI(m_pRowset, iColumn);
@@ -708,7 +708,7 @@ namespace Dallerex.DesktopSqlCe
             int nColumn = (HasBookmark)? 0 : 1;
 			// Uses the same ordinal-to-position rule as GetValue. The declared column type picks
 			// how the raw bytes are read.
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -740,7 +740,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -769,7 +769,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -802,7 +802,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -829,7 +829,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -867,7 +867,7 @@ namespace Dallerex.DesktopSqlCe
 			// all conversions are safe)
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -960,7 +960,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -989,7 +989,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
 			int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1018,7 +1018,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1026,19 +1026,19 @@ namespace Dallerex.DesktopSqlCe
 			{
 				case OleDbType.DBDATE:
 					return new DateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
 					// A time of day takes the date SQL Server gives a time alone, 1 January 1900.
 					return new DateTime(
 						1900, 1, 1,
-						(int)BitConverter.ToInt16(data,0),
+						BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIMESTAMP:
 					return new DateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4),
 						BitConverter.ToInt16(data,6),
@@ -1055,7 +1055,7 @@ namespace Dallerex.DesktopSqlCe
 			// is done through an unsafe cast or value conversion
 
             int nColumn = (HasBookmark)? 0 : 1;
-			SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iColumn - nColumn];
+			SqlCeColumn rcCol = m_arrCol[iColumn - nColumn];
 			OleDbType type = rcCol.Type.OleDbType;
 			byte[] data = GetBytes(iColumn);
 
@@ -1063,18 +1063,18 @@ namespace Dallerex.DesktopSqlCe
 			{
 				case OleDbType.DBDATE:
 					return new SqlDateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIME:
 					return new SqlDateTime(
 						1900, 1, 1,
-						(int)BitConverter.ToInt16(data,0),
+						BitConverter.ToInt16(data,0),
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4));
 				case OleDbType.DBTIMESTAMP:
 					return new SqlDateTime(
-						(int)BitConverter.ToInt16(data,0), 
+						BitConverter.ToInt16(data,0), 
 						BitConverter.ToInt16(data,2),
 						BitConverter.ToInt16(data,4),
 						BitConverter.ToInt16(data,6),
@@ -1189,7 +1189,7 @@ namespace Dallerex.DesktopSqlCe
 				// order. Each value is converted to the type of its index column.
 				if(index[iCol] == null || index[iCol] == DBNull.Value)
 				{
-					result = SqlCeApi.SetSeekStatusI(m_pRowset, 3); // DB_NULLVALUE
+					result = SqlCeApi.SetSeekStatusI(m_pRowset, (uint)ColumnStatus.IsNull);
 				}
 				else
 				{
@@ -1324,7 +1324,7 @@ namespace Dallerex.DesktopSqlCe
 
 				for(iCol = 0; iCol < iMax; iCol++)
 				{
-					SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iCol];
+					SqlCeColumn rcCol = m_arrCol[iCol];
 
 					if(iCol == 0 && HasBookmark)
 						rcCol.Name = "*";
@@ -1400,7 +1400,7 @@ namespace Dallerex.DesktopSqlCe
 			
 			for(iCol = 0; iCol < iMax; iCol++)
 			{
-				SqlCeColumn rcCol = (SqlCeColumn)m_arrCol[iCol];
+				SqlCeColumn rcCol = m_arrCol[iCol];
 				int iColumn = rcCol.Ordinal;
                 
 				// Null columns are left unset, so the new row keeps the column's default value,
