@@ -1,4 +1,4 @@
-Partial Public Class frmSplash
+Partial Public Class frmsplash
 
     Public Sub New()
         MyBase.New()
@@ -11,7 +11,7 @@ Partial Public Class frmSplash
 
     Public bActivated As Boolean
 
-    Private Sub frmSplash_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub frmsplash_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' Disposing on close means this instance cannot be shown again.
         Me.Dispose()
     End Sub

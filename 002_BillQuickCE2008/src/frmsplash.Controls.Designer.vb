@@ -1,4 +1,4 @@
-Partial Public Class frmSplash
+Partial Public Class frmsplash
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents lblAppName As System.Windows.Forms.Label
