@@ -12,7 +12,7 @@ Public Class frmExpLog
     ''' </summary>
     Public ELID As Integer = 0
 
-    Private WithEvents m_picker As DateTimePickerControl.DateTimePicker
+    Private WithEvents m_picker As DateTimePicker
 
     Public Sub New()
 
@@ -22,7 +22,7 @@ Public Class frmExpLog
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        m_picker = New DateTimePickerControl.DateTimePicker()
+        m_picker = New DateTimePicker()
 
         ' The picker takes the placeholder label's designer position and size, then replaces that
         ' label on the same parent.
@@ -30,7 +30,7 @@ Public Class frmExpLog
         m_picker.Size = labelPlaceHolder.Size
         m_picker.BackColor = Color.LightYellow
         m_picker.ForeColor = Color.DarkGreen
-        m_picker.Format = DateTimePickerControl.DateTimePickerFormat.Short
+        m_picker.Format = DateTimePickerFormat.Short
 
         labelPlaceHolder.Parent.Controls.Add(m_picker)
         labelPlaceHolder.Parent.Controls.Remove(labelPlaceHolder)

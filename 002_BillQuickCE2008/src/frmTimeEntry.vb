@@ -1,5 +1,4 @@
 Imports System.Data.SqlServerCe
-Imports BillQuickCE2008.DateTimePickerControl
 
 Partial Public Class frmTimeEntry
     ''' <summary>
