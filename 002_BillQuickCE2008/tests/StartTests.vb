@@ -1,4 +1,4 @@
-' Job 13, the start: Sub Main shows the setup wizard while Load_Wizard is "0" and then the main
+' The start: Sub Main shows the setup wizard while Load_Wizard is "0" and then the main
 ' window; with Load_Wizard "1" it goes straight to the main window. Run with HOME set to a temp
 ' folder, so the registry is private to the run.
 

@@ -1,4 +1,4 @@
-' Jobs 19-21, the sync: the main window's Sync button (cmdSync_Click) on a device folder made through
+' The sync: the main window's Sync button (cmdSync_Click) on a device folder made through
 ' 001 from stubs/dssce/device-schema.sql and a desktop database made from stubs/OleDb/desktop-schema.sql.
 ' The licence checks stay in force, so each sync starts behind them: the window is set up as its
 ' Verify button leaves it after the licence check (the user checked, the time increment read), and

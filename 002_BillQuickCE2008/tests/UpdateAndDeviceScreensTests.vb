@@ -1,4 +1,4 @@
-' Jobs 23 and 24: the update check and download (gp_GetUpdates through a local HTTP server reached
+' The update check and download (gp_GetUpdates through a local HTTP server reached
 ' with http_proxy, as the program is tried), and the device screens frmTimeEntry and frmExpLog on a
 ' device database made through 001 from stubs/dssce/device-schema.sql, over the program's device
 ' connection (m_cnGlobal) and a pipe opened without licence.
