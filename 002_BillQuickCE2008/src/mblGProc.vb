@@ -19,8 +19,8 @@ Module mblGProc
     Public gb_SecurityOn As Boolean = False
     Public gb_InEvalMode As Boolean = False
     Public cn As OleDbConnection
-    Public fiUDRIUrTEs As Boolean
-    Public fiUDRIUrEEs As Boolean
+    Public gb_AllUsersTEs As Boolean
+    Public gb_AllUsersEEs As Boolean
     Public restart As Boolean
     Public cnCE As OleDbConnection
     Public gs_TCJoinSecurity As String

@@ -92,8 +92,8 @@ Module mdlGetData
         l_cb = New OleDb.OleDbCommandBuilder(l_da)
         'open ppc  db
         'build query for TimeEntry table depending on security
-        If Not fiUDRIUrTEs And gs_SecurityOn = "Y" Then
-            ' When fiUDRIUrTEs is False and security is on, only the entries of the user in
+        If Not gb_AllUsersTEs And gs_SecurityOn = "Y" Then
+            ' When gb_AllUsersTEs is False and security is on, only the entries of the user in
             ' txtUserID are read. The same condition picks the matching delete or mark-sent
             ' statement after the import.
             options = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or (TimeEntry.TESendStatus)<>'1') AND TimeEntry.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
@@ -435,7 +435,7 @@ gTETaxes:
                     ' DoEvents lets the form process pending messages around the device
                     ' statements.
                     Application.DoEvents()
-                    If Not fiUDRIUrTEs And gs_SecurityOn = "Y" Then
+                    If Not gb_AllUsersTEs And gs_SecurityOn = "Y" Then
                         options = "DELETE FROM TimeEntry WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' And (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "DELETE FROM TimeEntry WHERE TimeEntry.TESendStatus Is Null Or (TimeEntry.TESendStatus <> '1' And TimeEntry.TESendStatus <> 'F');"
@@ -447,7 +447,7 @@ gTETaxes:
                     Application.DoEvents()
                 Else
                     Application.DoEvents()
-                    If Not fiUDRIUrTEs And gs_SecurityOn = "Y" Then
+                    If Not gb_AllUsersTEs And gs_SecurityOn = "Y" Then
                         options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F'));"
@@ -531,7 +531,7 @@ gTETaxes:
         l_cb = New OleDb.OleDbCommandBuilder(l_da)
         'pocket pc table
 
-        If Not fiUDRIUrEEs And gs_SecurityOn = "Y" Then
+        If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
             options = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or (ExpenseLog.ELSendStatus)<>'1') AND ExpenseLog.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
         Else
             options = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or(ExpenseLog.ELSendStatus)<>'1');"
@@ -809,7 +809,7 @@ gETaxes:
                 If objMain.chkDeleteEXp.CheckState = CheckState.Checked Then
 
                     Application.DoEvents()
-                    If Not fiUDRIUrEEs And gs_SecurityOn = "Y" Then
+                    If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
                         options = "DELETE  FROM ExpenseLog WHERE (ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "DELETE  FROM ExpenseLog WHERE ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F');"
@@ -822,7 +822,7 @@ gETaxes:
                 Else
                     Application.DoEvents()
 
-                    If Not fiUDRIUrEEs And gs_SecurityOn = "Y" Then
+                    If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
                         options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
                         options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F'));"

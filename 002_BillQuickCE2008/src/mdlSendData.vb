@@ -151,8 +151,8 @@ Module mdlSendData
         Dim readerLocal As OleDb.OleDbDataReader
         Dim paramValues As New List(Of String)
         Dim strSQL As String = "SELECT  DISTINCT Employee.EmployeeID,EmpLName,EmpMI,EmpFName,EmpCostRate,EmpBillRate,IsSub,OverHeadFactor "
-        If fiUDRIUrTEs = False And _
-            fiUDRIUrEEs = False And _
+        If gb_AllUsersTEs = False And _
+            gb_AllUsersEEs = False And _
             gs_SecurityOn = "Y" Then
             strSQL &= "FROM Employee WHERE EmployeeID = ? ORDER BY EmployeeID"
             paramValues.Add(objMain.txtUserID.Text)

@@ -93,9 +93,9 @@ Module mdlUserLevels
                 End If
 
                 If ls_Setting_Read(4) = 0 Then
-                    fiUDRIUrTEs = False
+                    gb_AllUsersTEs = False
                 Else
-                    fiUDRIUrTEs = True
+                    gb_AllUsersTEs = True
                 End If
 
                 If ls_Setting_Read(3) = 0 Then
@@ -128,9 +128,9 @@ Module mdlUserLevels
                 End If
 
                 If ls_Setting_Read(4) = 0 Then
-                    fiUDRIUrEEs = False
+                    gb_AllUsersEEs = False
                 Else
-                    fiUDRIUrEEs = True
+                    gb_AllUsersEEs = True
                 End If
 
                 If ls_Setting_Read(3) = 0 Then
