@@ -66,8 +66,8 @@ Module mdlGetData
         Dim l_sConLic As String
         Dim l_fUseRulesOnImport As Boolean
 
-        Dim options As String
-        Dim l_fVT As Boolean
+        Dim l_sSQL As String
+        Dim l_fRejected As Boolean
         Dim l_Param As IDbDataParameter
 
 
@@ -96,12 +96,12 @@ Module mdlGetData
             ' When gb_AllUsersTEs is False and security is on, only the entries of the user in
             ' txtUserID are read. The same condition picks the matching delete or mark-sent
             ' statement after the import.
-            options = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or (TimeEntry.TESendStatus)<>'1') AND TimeEntry.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
+            l_sSQL = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or (TimeEntry.TESendStatus)<>'1') AND TimeEntry.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
         Else
-            options = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or(TimeEntry.TESendStatus)<>'1');"
+            l_sSQL = "SELECT * FROM TimeEntry WHERE (((TimeEntry.TESendStatus) Is Null) Or(TimeEntry.TESendStatus)<>'1');"
         End If
 
-        m_adapter = New SqlCeDataAdapter(options, m_cnGlobal)
+        m_adapter = New SqlCeDataAdapter(l_sSQL, m_cnGlobal)
         If l_ds.Tables("TETableDevice") IsNot Nothing Then
             l_ds.Tables("TETableDevice").Clear() 'Throw Away old info
         End If
@@ -154,40 +154,40 @@ Module mdlGetData
                         ' record invalid.
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj Is Nothing Or IsDBNull(l_obj) Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
                         'Project ID
                         l_sFilter = "SELECT * FROM Project WHERE ProjectID ='" & Replace(l_ds.Tables("TETableDevice").Rows(l_iRec)("ProjectID") & "", "'", "''") & "'"
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj Is Nothing Or IsDBNull(l_obj) Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
                         'Activity Id
                         l_sFilter = "SELECT * FROM Activity WHERE ActivityID ='" & Replace(l_ds.Tables("TETableDevice").Rows(l_iRec)("ActivityID") & "", "'", "''") & "'"
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj Is Nothing Or IsDBNull(l_obj) Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
                         'Date Check
                         If IsDate(FormatDateTime(l_ds.Tables("TETableDevice").Rows(l_iRec)("TEDate"), DateFormat.ShortDate)) = False Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
                         'Hours could be null
                         If IsDBNull(l_ds.Tables("TETableDevice").Rows(l_iRec)("TEHours")) Or l_ds.Tables("TETableDevice").Rows(l_iRec)("TEHours") Is Nothing Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
                         'Premium Hours could be null
                         If IsDBNull(l_ds.Tables("TETableDevice").Rows(l_iRec)("aHours")) Or l_ds.Tables("TETableDevice").Rows(l_iRec)("aHours") Is Nothing Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
                     End If
                     'for all records noy just valid one.
-                    If Not l_fVT Then
+                    If Not l_fRejected Then
                         l_Row = l_dtTimeEntry.NewRow
                         ' The desktop row gets a new GUID. The device TEID is used only to mark
                         ' rejected rows.
@@ -397,9 +397,9 @@ gTETaxes:
                         ' delete and mark-sent statements both leave 'F' rows alone. Those rows
                         ' stay on the device and are read again on the next import, since the
                         ' SELECT takes every status other than '1'.
-                        options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = 'F' WHERE TimeEntry.TEID = @TEID"
+                        l_sSQL = "UPDATE TimeEntry SET TimeEntry.TESendStatus = 'F' WHERE TimeEntry.TEID = @TEID"
                         l_OleSqlCommand.Connection = m_cnGlobal
-                        l_OleSqlCommand.CommandText = options
+                        l_OleSqlCommand.CommandText = l_sSQL
                         l_OleSqlCommand.Parameters.Clear()
                         l_Param = l_OleSqlCommand.CreateParameter()
                         l_Param.ParameterName = "@TEID"
@@ -411,7 +411,7 @@ gTETaxes:
                     ' This reset comes after both branches so that a rejection cannot carry over
                     ' to the next record. The first record relies on the Boolean starting as
                     ' False.
-                    l_fVT = False
+                    l_fRejected = False
                 Next
                 Try
                     ' Nothing reaches the desktop database until this call, which inserts every
@@ -436,24 +436,24 @@ gTETaxes:
                     ' statements.
                     Application.DoEvents()
                     If Not gb_AllUsersTEs And gs_SecurityOn = "Y" Then
-                        options = "DELETE FROM TimeEntry WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' And (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        l_sSQL = "DELETE FROM TimeEntry WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' And (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
-                        options = "DELETE FROM TimeEntry WHERE TimeEntry.TESendStatus Is Null Or (TimeEntry.TESendStatus <> '1' And TimeEntry.TESendStatus <> 'F');"
+                        l_sSQL = "DELETE FROM TimeEntry WHERE TimeEntry.TESendStatus Is Null Or (TimeEntry.TESendStatus <> '1' And TimeEntry.TESendStatus <> 'F');"
                     End If
                     l_OleSqlCommand.Connection = m_cnGlobal
-                    l_OleSqlCommand.CommandText = options
+                    l_OleSqlCommand.CommandText = l_sSQL
                     l_OleSqlCommand.ExecuteNonQuery()
 
                     Application.DoEvents()
                 Else
                     Application.DoEvents()
                     If Not gb_AllUsersTEs And gs_SecurityOn = "Y" Then
-                        options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        l_sSQL = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F')) AND TimeEntry.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
-                        options = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F'));"
+                        l_sSQL = "UPDATE TimeEntry SET TimeEntry.TESendStatus = '1' WHERE ((TimeEntry.TESendStatus) Is Null Or ((TimeEntry.TESendStatus)<>'1' AND (TimeEntry.TESendStatus)<>'F'));"
                     End If
                     l_OleSqlCommand.Connection = m_cnGlobal
-                    l_OleSqlCommand.CommandText = options
+                    l_OleSqlCommand.CommandText = l_sSQL
                     l_OleSqlCommand.ExecuteNonQuery()
                     Application.DoEvents()
                 End If
@@ -512,9 +512,9 @@ gTETaxes:
         Dim l_dTax2 As Double
         Dim l_dTax3 As Double
         Dim l_sFilter As String
-        Dim options As String
+        Dim l_sSQL As String
 
-        Dim l_fVT As Boolean
+        Dim l_fRejected As Boolean
         Dim l_Param As IDbDataParameter
 
         If gp_OpenConnectionCE(True) = False Then
@@ -532,12 +532,12 @@ gTETaxes:
         'pocket pc table
 
         If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
-            options = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or (ExpenseLog.ELSendStatus)<>'1') AND ExpenseLog.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
+            l_sSQL = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or (ExpenseLog.ELSendStatus)<>'1') AND ExpenseLog.EmployeeID = '" & Replace(Trim$(objMain.txtUserID.Text), "'", "''") & "';"
         Else
-            options = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or(ExpenseLog.ELSendStatus)<>'1');"
+            l_sSQL = "SELECT * FROM ExpenseLog WHERE (((ExpenseLog.ELSendStatus) Is Null) Or(ExpenseLog.ELSendStatus)<>'1');"
         End If
 
-        m_adapter = New SqlCeDataAdapter(options, m_cnGlobal)
+        m_adapter = New SqlCeDataAdapter(l_sSQL, m_cnGlobal)
         If l_ds.Tables("ELTableDevice") IsNot Nothing Then
             l_ds.Tables("ELTableDevice").Clear() 'Throw Away old info
         End If
@@ -562,7 +562,7 @@ gTETaxes:
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj = 0 Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
                         'Project ID
@@ -570,7 +570,7 @@ gTETaxes:
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj = 0 Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
 
@@ -579,22 +579,22 @@ gTETaxes:
                         l_OleDbCommand.CommandText = l_sFilter
                         l_obj = l_OleDbCommand.ExecuteScalar
                         If l_obj = 0 Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
                         'Date Check
                         If IsDate(FormatDateTime(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELDate"), DateFormat.ShortDate)) = False Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
                         'Costs could be null
                         If IsDBNull(l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELCost")) Or l_ds.Tables("ELTableDevice").Rows(l_iRec)("ELCost") Is Nothing Then
-                            l_fVT = True
+                            l_fRejected = True
                         End If
 
 
                     End If
                     'for all records noy just valid one.
-                    If Not l_fVT Then
+                    If Not l_fRejected Then
                         l_Row = l_dtExpenseLog.NewRow
                         l_Row("ELID") = Guid.NewGuid()
                         l_Row("EmployeeID") = l_ds.Tables("ELTableDevice").Rows(l_iRec)("EmployeeID") & ""
@@ -779,9 +779,9 @@ gTETaxes:
 gETaxes:
                         ' This is the same 'F' marking as for time entries, keyed by the device
                         ' ELID.
-                        options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = 'F' WHERE ExpenseLog.ELID = @ELID"
+                        l_sSQL = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = 'F' WHERE ExpenseLog.ELID = @ELID"
                         l_OleSqlCommand.Connection = m_cnGlobal
-                        l_OleSqlCommand.CommandText = options
+                        l_OleSqlCommand.CommandText = l_sSQL
                         l_OleSqlCommand.Parameters.Clear()
                         l_Param = l_OleSqlCommand.CreateParameter()
                         l_Param.ParameterName = "@ELID"
@@ -790,7 +790,7 @@ gETaxes:
                         l_OleSqlCommand.ExecuteNonQuery()
                         l_OleSqlCommand.Parameters.Clear()
                     End If
-                    l_fVT = False
+                    l_fRejected = False
                 Next
 
                 Try
@@ -810,12 +810,12 @@ gETaxes:
 
                     Application.DoEvents()
                     If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
-                        options = "DELETE  FROM ExpenseLog WHERE (ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        l_sSQL = "DELETE  FROM ExpenseLog WHERE (ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
-                        options = "DELETE  FROM ExpenseLog WHERE ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F');"
+                        l_sSQL = "DELETE  FROM ExpenseLog WHERE ExpenseLog.ELSendStatus Is Null OR (ExpenseLog.ELSendStatus <>'1' AND ExpenseLog.ELSendStatus <>'F');"
                     End If
                     l_OleSqlCommand.Connection = m_cnGlobal
-                    l_OleSqlCommand.CommandText = options
+                    l_OleSqlCommand.CommandText = l_sSQL
                     l_OleSqlCommand.ExecuteNonQuery()
 
                     Application.DoEvents()
@@ -823,12 +823,12 @@ gETaxes:
                     Application.DoEvents()
 
                     If Not gb_AllUsersEEs And gs_SecurityOn = "Y" Then
-                        options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
+                        l_sSQL = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F')) AND ExpenseLog.EmployeeID ='" & Replace(objMain.txtUserID.Text, "'", "''") & "';"
                     Else
-                        options = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F'));"
+                        l_sSQL = "UPDATE ExpenseLog SET ExpenseLog.ELSendStatus = '1' WHERE ((ExpenseLog.ELSendStatus) Is Null Or ((ExpenseLog.ELSendStatus)<>'1' AND (ExpenseLog.ELSendStatus)<>'F'));"
                     End If
                     l_OleSqlCommand.Connection = m_cnGlobal
-                    l_OleSqlCommand.CommandText = options
+                    l_OleSqlCommand.CommandText = l_sSQL
                     l_OleSqlCommand.ExecuteNonQuery()
                     Application.DoEvents()
                 End If
