@@ -119,9 +119,9 @@ Exit_gf_checkversionst:
     ''' sample databases and any name ending in "ARK".
     ''' </summary>
     Private Sub fp_populateDBNames()
-        Dim ls_TableName As String
+        Dim ls_CatalogName As String
         Dim lt_DBSchema As DataTable
-        Dim lt_pvi As DataTable
+        Dim lt_BQSTable As DataTable
         Dim li_LoopCtrl As Int16
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -178,20 +178,20 @@ Exit_gf_checkversionst:
         lt_DBSchema = lc_cnSQLserver.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Catalogs, New Object() {Nothing})
         cmbDatabase.Items.Clear()
         For li_LoopCtrl = 0 To lt_DBSchema.Rows.Count - 1
-            ls_TableName = lt_DBSchema.Rows(li_LoopCtrl)("CATALOG_NAME").ToString
-            ls_TableName = ls_TableName.ToUpper
+            ls_CatalogName = lt_DBSchema.Rows(li_LoopCtrl)("CATALOG_NAME").ToString
+            ls_CatalogName = ls_CatalogName.ToUpper
             ' Names are upper-cased first, so the exclusion list ignores case. The combo still
             ' receives each name in its original spelling.
-            If (ls_TableName.Substring(ls_TableName.Length - 3) <> "ARK") And (ls_TableName <> "MASTER") And _
-                (ls_TableName <> "MSDB") And (ls_TableName <> "MODEL") And (ls_TableName <> "PUBS") And _
-                (ls_TableName <> "NORTHWIND") Then
+            If (ls_CatalogName.Substring(ls_CatalogName.Length - 3) <> "ARK") And (ls_CatalogName <> "MASTER") And _
+                (ls_CatalogName <> "MSDB") And (ls_CatalogName <> "MODEL") And (ls_CatalogName <> "PUBS") And _
+                (ls_CatalogName <> "NORTHWIND") Then
                 ' The restrictions are catalog, schema, table name and table type, so only a
                 ' table named BQSTable in this catalog is requested.
-                lt_pvi = lc_cnSQLserver.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, New Object() {ls_TableName, Nothing, "BQSTable", Nothing})
-                If lt_pvi.Rows.Count > 0 Then
+                lt_BQSTable = lc_cnSQLserver.GetOleDbSchemaTable(System.Data.OleDb.OleDbSchemaGuid.Tables, New Object() {ls_CatalogName, Nothing, "BQSTable", Nothing})
+                If lt_BQSTable.Rows.Count > 0 Then
                     cmbDatabase.Items.Add(lt_DBSchema.Rows(li_LoopCtrl)("CATALOG_NAME").ToString)
                 End If
-                lt_pvi = Nothing
+                lt_BQSTable = Nothing
             End If
         Next li_LoopCtrl
         lt_DBSchema = Nothing

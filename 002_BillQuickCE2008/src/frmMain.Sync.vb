@@ -192,12 +192,12 @@ Partial Public Class frmMain
         Dim tempHours As Object
         Dim tempIntHours As Double
         Dim tempDecHours As Double
-        Dim mFasterTime As Double
+        Dim dblIncrHundredths As Double
         Dim tempCheck As Double
         Dim strWork As String
         Dim dblWork As Double
         Dim dblWork2 As Double
-        Dim mww As Integer
+        Dim intWholeIncrs As Integer
 
         ff_RedoHours = hours
 
@@ -218,24 +218,24 @@ Partial Public Class frmMain
             ' The fraction is cut to two decimals first so the division and Mod below work on
             ' hundredths only.
             tempDecHours = Format(tempDecHours, "####0.00")
-            ' mww is the count of whole increments in the fraction. With a 0.5 increment, 7.25
-            ' gives fraction 0.25, mww 0 and 25 Mod 50 = 25, so the fraction becomes (0 + 1) * 0.5
-            ' and the result is 7.5. For 7.5, mww is 1 and 50 Mod 50 = 0, so it stays 7.5.
-            mww = Int(Str(tempDecHours / fdbl_TimeIncr))
-            mFasterTime = (100 * fdbl_TimeIncr)
+            ' intWholeIncrs is the count of whole increments in the fraction. With a 0.5 increment, 7.25
+            ' gives fraction 0.25, intWholeIncrs 0 and 25 Mod 50 = 25, so the fraction becomes (0 + 1) * 0.5
+            ' and the result is 7.5. For 7.5, intWholeIncrs is 1 and 50 Mod 50 = 0, so it stays 7.5.
+            intWholeIncrs = Int(Str(tempDecHours / fdbl_TimeIncr))
+            dblIncrHundredths = (100 * fdbl_TimeIncr)
             dblWork = 100 * tempDecHours
             dblWork2 = Int(dblWork)
             ' The check works in hundredths of an hour. A nonzero remainder means the fraction
             ' lies between increments, and it is then always rounded up, never down.
-            tempCheck = Int(dblWork2) Mod Int(mFasterTime)
+            tempCheck = Int(dblWork2) Mod Int(dblIncrHundredths)
 
             If tempCheck = 0 Then
 
-                tempDecHours = mww * fdbl_TimeIncr
+                tempDecHours = intWholeIncrs * fdbl_TimeIncr
 
             Else
 
-                tempDecHours = (mww + 1) * fdbl_TimeIncr
+                tempDecHours = (intWholeIncrs + 1) * fdbl_TimeIncr
 
             End If
 
