@@ -265,7 +265,7 @@ Partial Public Class FrmStartUp
                 Dim sLeft As String
 
                 Dim sRight As String
-                sSettings = CStr(rsTemp("Settings") & "")
+                sSettings = rsTemp("Settings") & ""
 
                 sLeft = Strings.Left(sSettings, InStr(1, sSettings, "|") - 1)
                 sRight = Mid(sSettings, InStr(1, sSettings, "|"))
@@ -480,7 +480,7 @@ Partial Public Class FrmStartUp
         Try
             rsTemp = cmdTemp.ExecuteReader
             While rsTemp.Read
-                gs_CoName = CStr(rsTemp("CoName") & "" & "")
+                gs_CoName = rsTemp("CoName") & ""
             End While
             txtCoName.Text = gs_CoName
 

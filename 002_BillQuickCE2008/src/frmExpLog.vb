@@ -196,7 +196,7 @@ Public Class frmExpLog
             Ins.Parameters("p17").Size = 50
             Ins.Prepare()
 
-            Ins.Parameters("p1").Value = CInt(inewELID)
+            Ins.Parameters("p1").Value = inewELID
             Ins.Parameters("p2").Value = Me.txtEmpID.Text.Trim
             Ins.Parameters("p3").Value = Me.txtProject.Text.Trim
             Ins.Parameters("p4").Value = Me.txtExpense.Text.Trim

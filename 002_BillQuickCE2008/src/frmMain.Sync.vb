@@ -254,7 +254,6 @@ Partial Public Class frmMain
     ''' </summary>
     Public Sub fp_FeeSchedCheck(ByRef empID As String, ByRef ProjID As String, ByRef AC As String, ByRef FS As String, ByRef OT As Short, ByRef AC_RateSwitch As Boolean)
 
-        Dim cmdThis As New OleDb.OleDbCommand
         Dim sSql As String
         Dim dbThis As OleDb.OleDbDataAdapter
         Dim fs_BillType As String

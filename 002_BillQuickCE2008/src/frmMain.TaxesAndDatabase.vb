@@ -391,7 +391,6 @@ Partial Public Class frmMain
         Dim szSql As String
         Dim vUserCount As String
         szSql = "SELECT Miscellaneous.VersionNum From Miscellaneous"
-        Dim sdp_SQL As String = cmbDatabase.Text.Trim
 
 ' Each GoTo Retry closes cnGlobal and reopens it with whatever gs_ConnectString holds at that
 ' moment, so the string must be rebuilt before jumping back.

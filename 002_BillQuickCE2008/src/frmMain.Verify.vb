@@ -463,7 +463,7 @@ Partial Public Class frmMain
             rsTemp = cmdTemp.ExecuteReader()
 
             While rsTemp.Read()
-                gs_CoName = CStr(rsTemp("CoName") & "")
+                gs_CoName = rsTemp("CoName") & ""
             End While
         Catch exp As Exception
             MessageBox.Show(exp.Message & vbCrLf & "(" & exp.StackTrace & ")" & vbCrLf)

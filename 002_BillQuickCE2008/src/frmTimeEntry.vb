@@ -322,7 +322,7 @@ Partial Public Class frmTimeEntry
             ' Types and sizes are fixed before Prepare; values are assigned after it.
             cm.Prepare()
 
-            cm.Parameters("p1").Value = CInt(ntTeid)
+            cm.Parameters("p1").Value = ntTeid
             cm.Parameters("p2").Value = txtEmpID.Text.Trim
             cm.Parameters("p3").Value = txtProject.Text.Trim
             cm.Parameters("p4").Value = txtActvity.Text.Trim
@@ -576,8 +576,6 @@ Partial Public Class frmTimeEntry
 
             lblTimer.Text = "Timer ON"
             lblTimer.ForeColor = Color.IndianRed
-            Dim INsertID As Guid
-            INsertID.ToString()
             cmdTimerRun.Enabled = False
             cmdTimerStop.Enabled = True
             cmdTimerPause.Enabled = True
