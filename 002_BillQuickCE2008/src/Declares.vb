@@ -17,7 +17,7 @@ Module Declares
                                      ByVal SectionName As String, _
                                      ByVal KeyName As String, _
                                      Optional ByVal DefaultValue As String = "", _
-                                     Optional ByVal ckEY As Boolean = False) As Object
+                                     Optional ByVal UseLocalMachine As Boolean = False) As Object
 
         Dim TheSetting As String
         Dim objSetting As RegistryKey
@@ -29,7 +29,7 @@ Module Declares
 
         ' Open the key.
 
-        If ckEY Then
+        If UseLocalMachine Then
             sAppPath = "SOFTWARE\" & AppName & "\" & _
                           SectionName.Trim
             objSetting = Registry.LocalMachine.OpenSubKey( _

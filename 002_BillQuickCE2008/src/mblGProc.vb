@@ -61,8 +61,8 @@ Module mblGProc
 
     Public Function CheckPassword(ByRef filetocheck As String) As Object
         Dim cnTemp As New OleDbConnection
-        Dim xfilename, xr, zx As String
-        Dim x As System.IO.StreamWriter
+        Dim xfilename, sTypedPwd, sEncPwd As String
+        Dim swPwdFile As System.IO.StreamWriter
         On Error GoTo hell
 
         cnTemp.Close()
@@ -75,19 +75,19 @@ hell:
         If Err.Number() = 5 Then
             'prompt user for password
             xfilename = Left(filetocheck, Len(filetocheck) - 3) & "PWD"
-            xr = InputBox("Invalid Password Please retype your password", "Invalid Password", 0)
-            zx = Trim(xr)
-            zx = DoEncrypt(zx)
-            If zx = "" Then
+            sTypedPwd = InputBox("Invalid Password Please retype your password", "Invalid Password", 0)
+            sEncPwd = Trim(sTypedPwd)
+            sEncPwd = DoEncrypt(sEncPwd)
+            If sEncPwd = "" Then
                 Exit Function
             End If
-            x = New IO.StreamWriter(xfilename, False, System.Text.Encoding.Default)
-            x.WriteLine(zx)
-            x.Close()
-            gf_SaveRegSetting(CEREGKEY, "GENERAL", "PWD", zx)
+            swPwdFile = New IO.StreamWriter(xfilename, False, System.Text.Encoding.Default)
+            swPwdFile.WriteLine(sEncPwd)
+            swPwdFile.Close()
+            gf_SaveRegSetting(CEREGKEY, "GENERAL", "PWD", sEncPwd)
 
             gs_ConnectString = "Provider=Microsoft.Jet.OLEDB.4.0;" _
-            & "Data Source=" & gs_TempDBDir & ";Jet OLEDB:Database Password=" & xr
+            & "Data Source=" & gs_TempDBDir & ";Jet OLEDB:Database Password=" & sTypedPwd
         End If
         cnTemp.Close()
     End Function
@@ -201,7 +201,7 @@ hell:
     End Function
 
 
-    Public Sub gp_ReadEmpSec(ByVal Rtemp As String)
+    Public Sub gp_ReadEmpSec(ByVal EmpID As String)
 
         Dim Rtnstr As String
         Dim Numpos, StartPos, EndPos As Integer
@@ -219,7 +219,7 @@ hell:
             strSQL = strSQL & "FROM Employee LEFT JOIN Passwords ON Employee.EmployeeID = Passwords.UserID "
             strSQL = strSQL & "WHERE (((Employee.EmployeeID)=?)); "
             cm = New OleDbCommand(strSQL, cnGlobal)
-            cm.Parameters.AddWithValue("@EmployeeID", Trim(Rtemp))
+            cm.Parameters.AddWithValue("@EmployeeID", Trim(EmpID))
             tmpObj = cm.ExecuteScalar()
             If Not tmpObj Is Nothing Or IsDBNull(tmpObj) Then
                 rs = cm.ExecuteReader()
@@ -229,7 +229,7 @@ hell:
             End If
 
             If tmpObj Is Nothing Or IsDBNull(tmpObj) Then
-                If UCase(Rtemp) = "SUPERVISOR" Then
+                If UCase(EmpID) = "SUPERVISOR" Then
                     Rtnstr = "SUPERVISOR|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|N|N|Y"
                 Else
                     GoTo crap
@@ -237,7 +237,7 @@ hell:
 
             Else
                 If Trim(Rtnstr) = "" Then
-                    Rtnstr = UCase(Rtemp) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
+                    Rtnstr = UCase(EmpID) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
                 Else
                     'decrypt then place correct info into sections
                     rs.Close()
@@ -252,25 +252,25 @@ hell:
                 If Numpos > 0 Then
                     gs_Password = Left(Rtnstr, Numpos - 1)
                 Else
-                    tmpstr1 = "Password is corrupted for employee '" & Rtemp & "'.Please "
+                    tmpstr1 = "Password is corrupted for employee '" & EmpID & "'.Please "
                     tmpstr1 = tmpstr1 & "fix the password using BillQuick or remove it from the employee table"
                     MsgBox(tmpstr1, MsgBoxStyle.Information, "Problem")
-                    If UCase(Rtemp) = "SUPERVISOR" Then
+                    If UCase(EmpID) = "SUPERVISOR" Then
                         Rtnstr = "SUPERVISOR|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|N|N|Y"
                         Continue Do
                     Else
-                        Rtnstr = UCase(Rtemp) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
+                        Rtnstr = UCase(EmpID) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
                         Continue Do
                     End If
                 End If
                 If Len(gs_Password) > 30 Or Len(gs_Password) = 0 Then
-                    tmpstr1 = "Password is corrupted for employee '" & Rtemp & "'.Please "
+                    tmpstr1 = "Password is corrupted for employee '" & EmpID & "'.Please "
                     tmpstr1 = tmpstr1 & "fix the password using BillQuick or remove it from the employee table"
                     MsgBox(tmpstr1, MsgBoxStyle.Information, "Problem")
-                    If UCase(Rtemp) = "SUPERVISOR" Then
+                    If UCase(EmpID) = "SUPERVISOR" Then
                         Rtnstr = "SUPERVISOR|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|F|N|N|Y"
                     Else
-                        Rtnstr = UCase(Rtemp) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
+                        Rtnstr = UCase(EmpID) & "|L|L|F|N|N|N|L|F|N|N|N|L|L|N|N|N|L|L|L|F|L|F|L|L|N|N|F|L|L|F|F|F|F|L|F|F|F|F|F|F|F|L|F|L|N|N|Y"
                     End If
                     Continue Do
                 Else
@@ -282,7 +282,7 @@ hell:
                             Numpos = StartPos
                         Else
                             For iLevel = i - 1 To 45
-                                If UCase(Rtemp) = "SUPERVISOR" Then
+                                If UCase(EmpID) = "SUPERVISOR" Then
                                     gs_UserLevel(iLevel) = "F" 'set the user permissions to full
                                 Else
                                     Select Case iLevel
