@@ -213,10 +213,10 @@ Partial Public Class FrmStartUp
             End If
 
             Dim rslt As Short
-            Dim sSecValue1 As String
-            Dim sSecValue2 As String
+            Dim sSecurity As String
+            Dim sLoginErr As String
 
-            rslt = gf_getSecuritySettings(0, gs_TempUserID, sSecValue1, sSecValue2, True)
+            rslt = gf_getSecuritySettings(0, gs_TempUserID, sSecurity, sLoginErr, True)
             If rslt <> 0 Then
                 MsgBox("Password is Incorrect or No Password specified", MsgBoxStyle.Critical, "BillQuick CE 2008")
                 txtPassID.Text = ""

@@ -329,15 +329,15 @@ Partial Public Class frmMain
             readerTemp = cmdTemp1.ExecuteReader()
 
             Dim s_Password As String
-            Dim mys_Password As String
-            Dim dsTemp As String
+            Dim s_Right As String
+            Dim s_Settings As String
             While readerTemp.Read()
 
-                dsTemp = readerTemp.Item("Settings") & ""
-                s_Password = VB.Left(dsTemp, InStr(1, dsTemp, "|") - 1)
-                mys_Password = VB.Mid(dsTemp, InStr(1, dsTemp, "|"))
+                s_Settings = readerTemp.Item("Settings") & ""
+                s_Password = VB.Left(s_Settings, InStr(1, s_Settings, "|") - 1)
+                s_Right = VB.Mid(s_Settings, InStr(1, s_Settings, "|"))
                 s_Password = gf_crypt("D", "BRINOMEX", s_Password)
-                dsTemp = Trim(s_Password) & Trim(mys_Password)
+                s_Settings = Trim(s_Password) & Trim(s_Right)
                 gs_Password = Trim(s_Password)
                 If Len(gs_Password) > 30 Or Len(gs_Password) = 0 Then
                     MsgBox("Password is corrupt. Please run FixData Utility. (cmdLogin2)", MsgBoxStyle.Information, "Problem")

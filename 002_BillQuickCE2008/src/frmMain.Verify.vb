@@ -213,7 +213,7 @@ Partial Public Class frmMain
         Dim intLogin As Short
         Dim sUserID, sPassword As String
         Dim sErrMsg As String
-        Dim iDefaulteMail As String
+        Dim sLoginErr As String
         bValid = True
         sUserID = uID
         sPassword = Pwd.Trim
@@ -268,7 +268,7 @@ Partial Public Class frmMain
         ' current user's settings.
         If fp_isSecurityOn() Then gs_SecurityOn = "Y" Else gs_SecurityOn = "N"
 
-        intLogin = gf_getSecuritySettings(0, gs_TempUserID, sSecurity, iDefaulteMail, True)
+        intLogin = gf_getSecuritySettings(0, gs_TempUserID, sSecurity, sLoginErr, True)
 
         ' Any non-zero result is treated as a password failure, including when no password was
         ' entered.
