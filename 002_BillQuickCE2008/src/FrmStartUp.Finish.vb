@@ -136,19 +136,19 @@ Partial Public Class FrmStartUp
         Try
             rsTemp = cmdLogin.ExecuteReader()
             While rsTemp.Read
-                Dim hashvalue As String
+                Dim sSettings As String
                 Dim TestPwd As String
-                hashvalue = rsTemp!Settings & ""
+                sSettings = rsTemp!Settings & ""
 
                 'TestPwd is the encrypted Password
-                TestPwd = Strings.Left(hashvalue, InStr(1, hashvalue, "|") - 1)
+                TestPwd = Strings.Left(sSettings, InStr(1, sSettings, "|") - 1)
 
-                'Blend is the part from the separator on
-                Dim Blend As String
-                Blend = Mid(hashvalue, InStr(1, hashvalue, "|"))
+                'sRight is the part from the separator on
+                Dim sRight As String
+                sRight = Mid(sSettings, InStr(1, sSettings, "|"))
 
                 TestPwd = gf_crypt("D", "BRINOMEX", TestPwd)
-                hashvalue = Trim(TestPwd) & Trim(Blend)
+                sSettings = Trim(TestPwd) & Trim(sRight)
 
                 'set the gs_password
                 gs_Password = Trim(TestPwd)
