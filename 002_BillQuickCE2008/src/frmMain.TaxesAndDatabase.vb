@@ -139,7 +139,7 @@ Partial Public Class frmMain
     Public Sub fp_ExpFeeSchedCheck(ByRef empID As String, ByRef ProjID As String, ByRef ExpID As String, ByRef fs_CurrProjFS As String)
         Dim odrExp As OleDbDataReader
         Dim cmdExpenseFS As New OleDbCommand()
-        Dim escapeQuote As String
+        Dim sFSQuery As String
         '*** FUNCTION: To find the tax for a exp,activity,reset of parent cost/fee
         Dim sQuery As String = "SELECT * FROM Expense WHERE ExpID = ?"
         Dim adpDetailsT As New OleDbDataAdapter(sQuery, cnGlobal)
@@ -154,38 +154,35 @@ Partial Public Class frmMain
             gp_cnGlobal(True)
             'CLEAR THE FEES BEFORE THE RECALCULATE RESULT IN COST FEE
             If dsGeneral.Tables("Expense2").Rows.Count > 0 Then
-                Dim pEmp As String = empID
-                Dim pProj As String = ProjID
-                Dim pExp As String = ExpID
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-                escapeQuote = "SELECT fsd.FSExpID, fsd.ExpID, fsd.ExpCost, fsd.Amount, fsd.FSExpMarkup, fsd.Reimbursable, "
-                escapeQuote &= "fsd.EmployeeID, fsd.Tax1_Rate, fsd.Tax2_Rate, fsd.Tax3_Rate, fsd.EGID, fsd.XGID, "
-                escapeQuote &= "ExpenseGroupDetail.ExpID , EmployeeGroupDetail.EmployeeID "
-                escapeQuote &= " FROM Employee RIGHT JOIN (((FeeScheduleDetailExp AS fsd LEFT JOIN ExpenseGroupDetail "
-                escapeQuote &= "ON fsd.XGID = ExpenseGroupDetail.XGID) LEFT JOIN EmployeeGroupDetail ON "
-                escapeQuote &= "fsd.EGID = EmployeeGroupDetail.EGID) LEFT JOIN Employee AS Employee_1 ON "
-                escapeQuote &= "fsd.EmployeeID = Employee_1.EmployeeID) ON "
-                escapeQuote &= "Employee.EmployeeID = EmployeeGroupDetail.EmployeeID "
+                sFSQuery = "SELECT fsd.FSExpID, fsd.ExpID, fsd.ExpCost, fsd.Amount, fsd.FSExpMarkup, fsd.Reimbursable, "
+                sFSQuery &= "fsd.EmployeeID, fsd.Tax1_Rate, fsd.Tax2_Rate, fsd.Tax3_Rate, fsd.EGID, fsd.XGID, "
+                sFSQuery &= "ExpenseGroupDetail.ExpID , EmployeeGroupDetail.EmployeeID "
+                sFSQuery &= " FROM Employee RIGHT JOIN (((FeeScheduleDetailExp AS fsd LEFT JOIN ExpenseGroupDetail "
+                sFSQuery &= "ON fsd.XGID = ExpenseGroupDetail.XGID) LEFT JOIN EmployeeGroupDetail ON "
+                sFSQuery &= "fsd.EGID = EmployeeGroupDetail.EGID) LEFT JOIN Employee AS Employee_1 ON "
+                sFSQuery &= "fsd.EmployeeID = Employee_1.EmployeeID) ON "
+                sFSQuery &= "Employee.EmployeeID = EmployeeGroupDetail.EmployeeID "
                 ' OLE DB binds ? markers by position, not by name, so the five parameters below
                 ' must stay in this exact order.
-                escapeQuote &= " WHERE ((FSExpID = ?) "
+                sFSQuery &= " WHERE ((FSExpID = ?) "
                 ' A fee-schedule row matches when it names this expense directly or through its
                 ' expense group, and this employee directly or through the employee group.
-                escapeQuote &= " AND ((fsd.ExpID = ? OR "
-                escapeQuote &= "ExpenseGroupDetail.ExpID = ?) AND "
-                escapeQuote &= "(fsd.EmployeeID = ? OR "
-                escapeQuote &= "EmployeeGroupDetail.EmployeeID = ?)));"
+                sFSQuery &= " AND ((fsd.ExpID = ? OR "
+                sFSQuery &= "ExpenseGroupDetail.ExpID = ?) AND "
+                sFSQuery &= "(fsd.EmployeeID = ? OR "
+                sFSQuery &= "EmployeeGroupDetail.EmployeeID = ?)));"
 
 
                 With cmdExpenseFS
                     .CommandType = CommandType.Text
                     .Connection = cnGlobal
-                    .CommandText = escapeQuote
+                    .CommandText = sFSQuery
                     .Parameters.AddWithValue("@FSExpID", If(fs_CurrProjFS, ""))
-                    .Parameters.AddWithValue("@ExpID", Trim(pExp))
-                    .Parameters.AddWithValue("@GroupExpID", Trim(pExp))
-                    .Parameters.AddWithValue("@EmployeeID", Trim(pEmp))
-                    .Parameters.AddWithValue("@GroupEmployeeID", Trim(pEmp))
+                    .Parameters.AddWithValue("@ExpID", Trim(ExpID))
+                    .Parameters.AddWithValue("@GroupExpID", Trim(ExpID))
+                    .Parameters.AddWithValue("@EmployeeID", Trim(empID))
+                    .Parameters.AddWithValue("@GroupEmployeeID", Trim(empID))
                     ' The timeout comes from the registry, defaulting to 90 when the setting is
                     ' absent.
                     .CommandTimeout = gf_GetRegSetting("BQ90", "GENERAL", "CommandTimeOut", "90", False)
