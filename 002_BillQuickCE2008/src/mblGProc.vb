@@ -589,10 +589,7 @@ ChkNewRelease:
             MyWebRequest.Timeout = 5000
             mwresponse = MyWebRequest.GetResponse()
             If ShowProgress Then
-                Dim s As String = "Software\BRINOMEX\CE08"
-                Dim key As String = "RunUpdate"
-                Dim value As String = "0"
-                gp_WritetoReg(s, key, value)
+                gp_WritetoReg("Software\BRINOMEX\CE08", "RunUpdate", "0")
                 FS = New IO.FileStream(gs_AppPath & "\CEUpdate.exe", IO.FileMode.Create)
                 sStream = mwresponse.GetResponseStream
                 pb_frm = New msgForm
@@ -618,10 +615,7 @@ ChkNewRelease:
                     If gb_CancelPressed = True Then gb_CancelPressed = False : GoTo DoneCatch
                 Loop Until ByteCount = 0
                 pb_frm.pbProg.Value = pb_frm.pbProg.Maximum
-                Dim s1 As String = "Software\BRINOMEX\CE08"
-                Dim key1 As String = "RunUpdate"
-                Dim value1 As String = "1"
-                gp_WritetoReg(s1, key1, value1)
+                gp_WritetoReg("Software\BRINOMEX\CE08", "RunUpdate", "1")
                 pb_frm.Close()
                 pb_frm = Nothing
                 MsgBox("Download completed successfully!", MsgBoxStyle.Information, "Message")

@@ -34,8 +34,6 @@ Module mdlMain
         If gf_GetfromReg(strSubkey, strEntry, "0") = "1" Then
             If MsgBox("Would you like to install the recently downloaded update?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Question") = MsgBoxResult.Yes Then
                 Shell(gs_AppPath & "\CEUpdate.exe", vbMaximizedFocus, False)
-                strSubkey = "Software\BRINOMEX\CE08"
-                strEntry = "RunUpdate"
                 gp_WritetoReg(strSubkey, strEntry, "0")
             End If
         End If
