@@ -139,12 +139,12 @@ Public Class frmExpLog
 
             ''Get next ELID
             Dim cmd As New SqlCeCommand("Select Max(ElID) From ExpenseLog", m_cnGlobal)
-            Dim NewELID As Object
+            Dim varMaxELID As Object
             Dim inewELID As Integer
-            NewELID = cmd.ExecuteScalar()
+            varMaxELID = cmd.ExecuteScalar()
             ' An empty ExpenseLog gives DBNull, so the first entry gets ELID 1.
-            If Not IsDBNull(NewELID) Then
-                inewELID = NewELID + 1
+            If Not IsDBNull(varMaxELID) Then
+                inewELID = varMaxELID + 1
             Else
                 inewELID = 1
             End If
@@ -223,7 +223,7 @@ Public Class frmExpLog
 
             Dim entrydate As Date
             entrydate = Me.m_picker.Value
-            ' Only the date part is stored, in the device's short date format; the update at 672
+            ' Only the date part is stored, in the device's short date format; fp_UpdateEL
             ' writes the picker value through implicit string conversion instead.
             Ins.Parameters("p17").Value = entrydate.ToShortDateString
 

@@ -885,23 +885,23 @@ Partial Public Class frmTimeEntry
 
     ''' <summary>
     ''' Maps each time's clock reading to minutes since midnight, the unit fp_ConvertToTimeFormat
-    ''' reads back; 1:30 PM gives 810. Dates starts at midnight of DateTime's minimum date, where
+    ''' reads back; 1:30 PM gives 810. ctSlotTime starts at midnight of DateTime's minimum date, where
     ''' CDate places a time-only string, so each 15-minute step can match. A time off the 15-minute
     ''' grid matches no step and leaves the ByRef argument as the caller passed it.
     ''' </summary>
     Public Shared Function fp_GetTimeSlotValue(ByVal StartDateTime As Date, _
     ByVal EndDateTime As Date, ByVal mintimeincr As String, _
     ByRef StartTime As Integer, ByRef StopTime As Integer) As Integer
-        Dim _dates As Integer = 0
-        Dim Dates As DateTime
-        For _dates = 0 To 2400 Step 15
-            If CDate(FormatDateTime(StartDateTime, DateFormat.ShortTime)) = Dates Then
-                StartTime = _dates
+        Dim intMinutes As Integer = 0
+        Dim ctSlotTime As DateTime
+        For intMinutes = 0 To 2400 Step 15
+            If CDate(FormatDateTime(StartDateTime, DateFormat.ShortTime)) = ctSlotTime Then
+                StartTime = intMinutes
             End If
-            If CDate(FormatDateTime(EndDateTime, DateFormat.ShortTime)) = Dates Then
-                StopTime = _dates
+            If CDate(FormatDateTime(EndDateTime, DateFormat.ShortTime)) = ctSlotTime Then
+                StopTime = intMinutes
             End If
-            Dates = DateAdd(DateInterval.Minute, 15, Dates)
+            ctSlotTime = DateAdd(DateInterval.Minute, 15, ctSlotTime)
         Next
     End Function
 
