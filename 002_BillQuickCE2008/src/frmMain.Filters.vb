@@ -110,12 +110,11 @@ Partial Public Class frmMain
 
 
         Else
-            ' The variable names are swapped in this branch; what counts is the argument order
-            ' (key, value name, data), and here the data passed is an empty string.
-            newVal = "SOFTWARE\MICROSOFT\WINDOWS\CurrentVersion\Run"
+            ' Here the data passed is an empty string.
+            subkeyStr = "SOFTWARE\MICROSOFT\WINDOWS\CurrentVersion\Run"
             ValueName = "CE08"
-            subkeyStr = ""
-            gp_WritetoRegMac(newVal, ValueName, subkeyStr)
+            newVal = ""
+            gp_WritetoRegMac(subkeyStr, ValueName, newVal)
         End If
 
     End Sub
