@@ -27,9 +27,9 @@ Partial Public Class FrmStartUp
         Dim cmdTemp As OleDbCommand 'ADODB.Command
         Dim sSQL As String
         Dim TempRS As OleDbDataReader 'ADODB.Recordset
-        Dim itab_Index As String
-        itab_Index = tabStartupWiz.SelectedTab.Key
-        Select Case itab_Index
+        Dim sTabKey As String
+        sTabKey = tabStartupWiz.SelectedTab.Key
+        Select Case sTabKey
             Case "TabPage00"
                 tabStartupWiz.SelectedTab = tabStartupWiz.Tabs("TabPage01")
                 TB.Tools("kPrevious").SharedProps.Enabled = True
@@ -308,9 +308,9 @@ Partial Public Class FrmStartUp
     End Sub
 
     Private Sub btnPrevious_Click()
-        Dim itab_Index As String
-        itab_Index = tabStartupWiz.SelectedTab.Key
-        Select Case itab_Index
+        Dim sTabKey As String
+        sTabKey = tabStartupWiz.SelectedTab.Key
+        Select Case sTabKey
             Case "TabPage01"
                 B.Visible = False
                 lblDatabaseType.Font = New Font("Microsoft Sans Serif", 8.25!, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
