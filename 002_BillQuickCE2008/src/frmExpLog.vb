@@ -12,7 +12,7 @@ Public Class frmExpLog
     ''' </summary>
     Public ELID As Integer = 0
 
-    Private WithEvents m_picker As DateTimePickerControl.DateTimePicker
+    Private WithEvents m_picker As DateTimePicker
 
     Public Sub New()
 
@@ -22,7 +22,7 @@ Public Class frmExpLog
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        m_picker = New DateTimePickerControl.DateTimePicker()
+        m_picker = New DateTimePicker()
 
         ' The picker takes the placeholder label's designer position and size, then replaces that
         ' label on the same parent.
@@ -30,7 +30,7 @@ Public Class frmExpLog
         m_picker.Size = labelPlaceHolder.Size
         m_picker.BackColor = Color.LightYellow
         m_picker.ForeColor = Color.DarkGreen
-        m_picker.Format = DateTimePickerControl.DateTimePickerFormat.Short
+        m_picker.Format = DateTimePickerFormat.Short
 
         labelPlaceHolder.Parent.Controls.Add(m_picker)
         labelPlaceHolder.Parent.Controls.Remove(labelPlaceHolder)
@@ -139,12 +139,12 @@ Public Class frmExpLog
 
             ''Get next ELID
             Dim cmd As New SqlCeCommand("Select Max(ElID) From ExpenseLog", m_cnGlobal)
-            Dim NewELID As Object
+            Dim varMaxELID As Object
             Dim inewELID As Integer
-            NewELID = cmd.ExecuteScalar()
+            varMaxELID = cmd.ExecuteScalar()
             ' An empty ExpenseLog gives DBNull, so the first entry gets ELID 1.
-            If Not IsDBNull(NewELID) Then
-                inewELID = NewELID + 1
+            If Not IsDBNull(varMaxELID) Then
+                inewELID = varMaxELID + 1
             Else
                 inewELID = 1
             End If
@@ -196,7 +196,7 @@ Public Class frmExpLog
             Ins.Parameters("p17").Size = 50
             Ins.Prepare()
 
-            Ins.Parameters("p1").Value = CInt(inewELID)
+            Ins.Parameters("p1").Value = inewELID
             Ins.Parameters("p2").Value = Me.txtEmpID.Text.Trim
             Ins.Parameters("p3").Value = Me.txtProject.Text.Trim
             Ins.Parameters("p4").Value = Me.txtExpense.Text.Trim
@@ -223,7 +223,7 @@ Public Class frmExpLog
 
             Dim entrydate As Date
             entrydate = Me.m_picker.Value
-            ' Only the date part is stored, in the device's short date format; the update at 672
+            ' Only the date part is stored, in the device's short date format; fp_UpdateEL
             ' writes the picker value through implicit string conversion instead.
             Ins.Parameters("p17").Value = entrydate.ToShortDateString
 

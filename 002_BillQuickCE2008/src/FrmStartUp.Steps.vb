@@ -27,9 +27,9 @@ Partial Public Class FrmStartUp
         Dim cmdTemp As OleDbCommand 'ADODB.Command
         Dim sSQL As String
         Dim TempRS As OleDbDataReader 'ADODB.Recordset
-        Dim itab_Index As String
-        itab_Index = tabStartupWiz.SelectedTab.Key
-        Select Case itab_Index
+        Dim sTabKey As String
+        sTabKey = tabStartupWiz.SelectedTab.Key
+        Select Case sTabKey
             Case "TabPage00"
                 tabStartupWiz.SelectedTab = tabStartupWiz.Tabs("TabPage01")
                 TB.Tools("kPrevious").SharedProps.Enabled = True
@@ -213,10 +213,10 @@ Partial Public Class FrmStartUp
             End If
 
             Dim rslt As Short
-            Dim sSecValue1 As String
-            Dim sSecValue2 As String
+            Dim sSecurity As String
+            Dim sLoginErr As String
 
-            rslt = gf_getSecuritySettings(0, gs_TempUserID, sSecValue1, sSecValue2, True)
+            rslt = gf_getSecuritySettings(0, gs_TempUserID, sSecurity, sLoginErr, True)
             If rslt <> 0 Then
                 MsgBox("Password is Incorrect or No Password specified", MsgBoxStyle.Critical, "BillQuick CE 2008")
                 txtPassID.Text = ""
@@ -265,7 +265,7 @@ Partial Public Class FrmStartUp
                 Dim sLeft As String
 
                 Dim sRight As String
-                sSettings = CStr(rsTemp("Settings") & "")
+                sSettings = rsTemp("Settings") & ""
 
                 sLeft = Strings.Left(sSettings, InStr(1, sSettings, "|") - 1)
                 sRight = Mid(sSettings, InStr(1, sSettings, "|"))
@@ -308,9 +308,9 @@ Partial Public Class FrmStartUp
     End Sub
 
     Private Sub btnPrevious_Click()
-        Dim itab_Index As String
-        itab_Index = tabStartupWiz.SelectedTab.Key
-        Select Case itab_Index
+        Dim sTabKey As String
+        sTabKey = tabStartupWiz.SelectedTab.Key
+        Select Case sTabKey
             Case "TabPage01"
                 B.Visible = False
                 lblDatabaseType.Font = New Font("Microsoft Sans Serif", 8.25!, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
@@ -480,7 +480,7 @@ Partial Public Class FrmStartUp
         Try
             rsTemp = cmdTemp.ExecuteReader
             While rsTemp.Read
-                gs_CoName = CStr(rsTemp("CoName") & "" & "")
+                gs_CoName = rsTemp("CoName") & ""
             End While
             txtCoName.Text = gs_CoName
 
